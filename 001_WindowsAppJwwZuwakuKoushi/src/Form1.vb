@@ -307,10 +307,10 @@ Public Class Form1
                 Select Case True
                     ' Select Case True runs only the first case whose expression is True. A text
                     ' containing a listed drawing type never reaches the broader "図" case below.
-                    Case Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図面リスト|案内図|敷地図|敷地情報図|配置図|特記仕様書|仕上表|工事区分|面積表|求積図|求積表|平面図|立面図|断面図|詳細図|矩計図|展開図|天井伏図|建具表|建具キープラン|家具キープラン|サインキープラン|ユニット図|家具図|サイン図|法規チェック図|外構図|整備図|現況図|撤去図|改修図|範囲図|参考図|設備図|電気図|EV図")
+                    Case Regex.IsMatch(LayerScaleA(i), "図面リスト|案内図|敷地図|敷地情報図|配置図|特記仕様書|仕上表|工事区分|面積表|求積図|求積表|平面図|立面図|断面図|詳細図|矩計図|展開図|天井伏図|建具表|建具キープラン|家具キープラン|サインキープラン|ユニット図|家具図|サイン図|法規チェック図|外構図|整備図|現況図|撤去図|改修図|範囲図|参考図|設備図|電気図|EV図")
                         ' Continue For also skips the broader case, so such text is not chosen at
                         ' all.
-                        If Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "による") Then
+                        If Regex.IsMatch(LayerScaleA(i), "による") Then
                             Continue For
                         End If
                         iKeta = 0
@@ -333,7 +333,7 @@ Public Class Form1
                     ' There is no Exit For here, unlike the case above. A later text that also
                     ' passes replaces this choice, and a hit in the first case still ends the
                     ' loop.
-                    Case Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図") AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "製図") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図面") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図面名称") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図面名") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図名") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図　名") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図面番号") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "意匠図") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図面管理") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図面枠") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "設計図") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図面作成") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図示") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "図書") = False AndAlso Text.RegularExpressions.Regex.IsMatch(LayerScaleA(i), "による") = False
+                    Case Regex.IsMatch(LayerScaleA(i), "図") AndAlso Regex.IsMatch(LayerScaleA(i), "製図") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面名称") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面名") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図名") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図　名") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面番号") = False AndAlso Regex.IsMatch(LayerScaleA(i), "意匠図") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面管理") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面枠") = False AndAlso Regex.IsMatch(LayerScaleA(i), "設計図") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面作成") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図示") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図書") = False AndAlso Regex.IsMatch(LayerScaleA(i), "による") = False
                         iKeta = 0
                         For Each st In StrngSep(sLayerScaleA(i))
                             Scl(iKeta) = st
@@ -353,7 +353,7 @@ Public Class Form1
                     ' Frame types 0/1 fill the A1/A2 box, 2/3 the A3/A4 box, 6 a single box, and
                     ' 4/5 both boxes.
                     Case Hairetsu.GetiSclTyp = 0 Or Hairetsu.GetiSclTyp = 1
-                        If Text.RegularExpressions.Regex.IsMatch(Line, "A1") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ１") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "A2") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ２") = True Then
+                        If Regex.IsMatch(Line, "A1") = True Or Regex.IsMatch(Line, "Ａ１") = True Or Regex.IsMatch(Line, "A2") = True Or Regex.IsMatch(Line, "Ａ２") = True Then
                             iKeta = 0
                             For Each st In StrngSep(sLayerScaleA(i))
                                 Scl(iKeta) = st
@@ -364,15 +364,15 @@ Public Class Form1
                             If (Scl(1)) < (ZmnSize / iScale) Then
                                 ' Order of checks: "図示" first, then the three dash forms, then
                                 ' "1/". The first that matches decides what goes into the box.
-                                If Text.RegularExpressions.Regex.IsMatch(Line, "図示") = True Then
+                                If Regex.IsMatch(Line, "図示") = True Then
                                     TextBox2.Text = "図示"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "－") = True Then
+                                ElseIf Regex.IsMatch(Line, "－") = True Then
                                     TextBox2.Text = "－"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "―") = True Then
+                                ElseIf Regex.IsMatch(Line, "―") = True Then
                                     TextBox2.Text = "―"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "-") = True Then
+                                ElseIf Regex.IsMatch(Line, "-") = True Then
                                     TextBox2.Text = "-"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "1/") = True Then
+                                ElseIf Regex.IsMatch(Line, "1/") = True Then
                                     FielNmae = "/"
                                     ' Removes everything before the "1" of the first "/", so "A1
                                     ' 1/100" gives "1/100". A later matching text overwrites the
@@ -381,7 +381,7 @@ Public Class Form1
                                     TextBox2.Text = Line
                                 End If
                             End If
-                        ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "1/") = True And Line.IndexOf(")") = -1 And Line.IndexOf("）") = -1 Then
+                        ElseIf Regex.IsMatch(Line, "1/") = True And Line.IndexOf(")") = -1 And Line.IndexOf("）") = -1 Then
                             iKeta = 0
                             For Each st In StrngSep(sLayerScaleA(i))
                                 Scl(iKeta) = st
@@ -397,28 +397,28 @@ Public Class Form1
                         ' TextBox2 for them.
                         TextBox3.Enabled = False
                     Case Hairetsu.GetiSclTyp = 2 Or Hairetsu.GetiSclTyp = 3
-                        If Text.RegularExpressions.Regex.IsMatch(Line, "A3") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ３") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "A4") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ４") = True Then
+                        If Regex.IsMatch(Line, "A3") = True Or Regex.IsMatch(Line, "Ａ３") = True Or Regex.IsMatch(Line, "A4") = True Or Regex.IsMatch(Line, "Ａ４") = True Then
                             iKeta = 0
                             For Each st In StrngSep(sLayerScaleA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
                             If (Scl(1)) < (ZmnSize / iScale / 6) Then
-                                If Text.RegularExpressions.Regex.IsMatch(Line, "図示") = True Then
+                                If Regex.IsMatch(Line, "図示") = True Then
                                     TextBox3.Text = "図示"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "－") = True Then
+                                ElseIf Regex.IsMatch(Line, "－") = True Then
                                     TextBox3.Text = "－"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "―") = True Then
+                                ElseIf Regex.IsMatch(Line, "―") = True Then
                                     TextBox3.Text = "―"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "-") = True Then
+                                ElseIf Regex.IsMatch(Line, "-") = True Then
                                     TextBox3.Text = "-"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "1/") = True Then
+                                ElseIf Regex.IsMatch(Line, "1/") = True Then
                                     FielNmae = "/"
                                     Line = Line.Remove(0, Line.IndexOf(FielNmae) - 1)
                                     TextBox3.Text = Line
                                 End If
                             End If
-                        ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "1/") = True And Line.IndexOf(")") = -1 And Line.IndexOf("）") = -1 Then
+                        ElseIf Regex.IsMatch(Line, "1/") = True And Line.IndexOf(")") = -1 And Line.IndexOf("）") = -1 Then
                             iKeta = 0
                             For Each st In StrngSep(sLayerScaleA(i))
                                 Scl(iKeta) = st
@@ -433,18 +433,18 @@ Public Class Form1
                         ' Frames of type 2/3 use TextBox3 alone.
                         TextBox2.Enabled = False
                     Case Hairetsu.GetiSclTyp = 6
-                        If Text.RegularExpressions.Regex.IsMatch(Line, "図示") = True Then
+                        If Regex.IsMatch(Line, "図示") = True Then
                             iKeta = 0
                             For Each st In StrngSep(sLayerScaleA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
                             If (Scl(1)) < (ZmnSize / iScale / 6) Then
-                                If Text.RegularExpressions.Regex.IsMatch(Line, "図示") = True Then
+                                If Regex.IsMatch(Line, "図示") = True Then
                                     TextBox2.Text = "図示"
                                 End If
                             End If
-                        ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "1/") = True And Line.IndexOf(")") = -1 And Line.IndexOf("）") = -1 Then
+                        ElseIf Regex.IsMatch(Line, "1/") = True And Line.IndexOf(")") = -1 And Line.IndexOf("）") = -1 Then
                             iKeta = 0
                             For Each st In StrngSep(sLayerScaleA(i))
                                 Scl(iKeta) = st
@@ -463,22 +463,22 @@ Public Class Form1
                         TextBox3.Enabled = False
                     Case Hairetsu.GetiSclTyp = 4 Or Hairetsu.GetiSclTyp = 5
                         FielNmae = "/"
-                        If Text.RegularExpressions.Regex.IsMatch(Line, "A1") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ１") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "A2") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ２") = True Then
+                        If Regex.IsMatch(Line, "A1") = True Or Regex.IsMatch(Line, "Ａ１") = True Or Regex.IsMatch(Line, "A2") = True Or Regex.IsMatch(Line, "Ａ２") = True Then
                             iKeta = 0
                             For Each st In StrngSep(sLayerScaleA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
                             If (Scl(1)) < (ZmnSize / iScale / 6) Then
-                                If Text.RegularExpressions.Regex.IsMatch(Line, "図示") = True Then
+                                If Regex.IsMatch(Line, "図示") = True Then
                                     TextBox2.Text = "図示"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "－") = True Then
+                                ElseIf Regex.IsMatch(Line, "－") = True Then
                                     TextBox2.Text = "－"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "―") = True Then
+                                ElseIf Regex.IsMatch(Line, "―") = True Then
                                     TextBox2.Text = "―"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "-") = True Then
+                                ElseIf Regex.IsMatch(Line, "-") = True Then
                                     TextBox2.Text = "-"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "1/") = True Then
+                                ElseIf Regex.IsMatch(Line, "1/") = True Then
                                     FielNmae = "/"
                                     Line = Line.Remove(0, Line.IndexOf(FielNmae) - 1)
                                     TextBox2.Text = Line
@@ -487,22 +487,22 @@ Public Class Form1
                         End If
                         ' Line may already have been cut down by the A1/A2 branch above, and this
                         ' test runs on the cut text.
-                        If Text.RegularExpressions.Regex.IsMatch(Line, "A3") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ３") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "A4") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ４") = True Then
+                        If Regex.IsMatch(Line, "A3") = True Or Regex.IsMatch(Line, "Ａ３") = True Or Regex.IsMatch(Line, "A4") = True Or Regex.IsMatch(Line, "Ａ４") = True Then
                             iKeta = 0
                             For Each st In StrngSep(sLayerScaleA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
                             If (Scl(1)) < (ZmnSize / iScale / 6) Then
-                                If Text.RegularExpressions.Regex.IsMatch(Line, "図示") = True Then
+                                If Regex.IsMatch(Line, "図示") = True Then
                                     TextBox3.Text = "図示"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "－") = True Then
+                                ElseIf Regex.IsMatch(Line, "－") = True Then
                                     TextBox3.Text = "－"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "―") = True Then
+                                ElseIf Regex.IsMatch(Line, "―") = True Then
                                     TextBox3.Text = "―"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "-") = True Then
+                                ElseIf Regex.IsMatch(Line, "-") = True Then
                                     TextBox3.Text = "-"
-                                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, "1/") = True Then
+                                ElseIf Regex.IsMatch(Line, "1/") = True Then
                                     FielNmae = "/"
                                     Line = Line.Remove(0, Line.IndexOf(FielNmae) - 1)
                                     TextBox3.Text = Line
@@ -743,7 +743,7 @@ Public Class Form1
                     If (Scl(1)) < (ZmnSize / iScale / 6) Then
                         iTxtcng = 1
                     End If
-                ElseIf Text.RegularExpressions.Regex.IsMatch(Line, GetZmnNmae) Then
+                ElseIf Regex.IsMatch(Line, GetZmnNmae) Then
                     FielNmae = """"
                     Line = Left(Line, Line.IndexOf(FielNmae) + 1) & ZmnNmae
 
@@ -762,7 +762,7 @@ Public Class Form1
             ' first matching pattern edits the line.
             If Hairetsu.GetiSclTyp = 0 Or Hairetsu.GetiSclTyp = 1 Then
                 If Left(Line, 2) = "ch" Then
-                    If Text.RegularExpressions.Regex.IsMatch(Line, "A1") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ１") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "A2") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ２") = True Then
+                    If Regex.IsMatch(Line, "A1") = True Or Regex.IsMatch(Line, "Ａ１") = True Or Regex.IsMatch(Line, "A2") = True Or Regex.IsMatch(Line, "Ａ２") = True Then
                         ' Only a marker that occurs exactly once is replaced. Text with two "1/"
                         ' falls through to the later tests and may be left unchanged.
                         If Line.IndexOf("1/") > -1 And Line.IndexOf("1/") = Line.LastIndexOf("1/") Then
@@ -1067,7 +1067,7 @@ Public Class Form1
                 End If
             ElseIf Hairetsu.GetiSclTyp = 2 Or Hairetsu.GetiSclTyp = 3 Then
                 If Left(Line, 2) = "ch" Then
-                    If Text.RegularExpressions.Regex.IsMatch(Line, "A3") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ３") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "A4") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ４") = True Then
+                    If Regex.IsMatch(Line, "A3") = True Or Regex.IsMatch(Line, "Ａ３") = True Or Regex.IsMatch(Line, "A4") = True Or Regex.IsMatch(Line, "Ａ４") = True Then
                         If Line.IndexOf("1/") > -1 And Line.IndexOf("1/") = Line.LastIndexOf("1/") Then
                             FielNmae = "/"
                             If Line.IndexOf("0(") = -1 And Line.IndexOf("0 (") = -1 And Right(Line, 1) = ")" And Right(Line, 3) <> "A3)" And Right(Line, 3) <> "A4)" Then
@@ -1480,7 +1480,7 @@ Public Class Form1
                 ' Two-size frames make two passes over the same line: A1/A2 first, then A3/A4 on
                 ' the result.
                 If Left(Line, 2) = "ch" Then
-                    If Text.RegularExpressions.Regex.IsMatch(Line, "A1") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ１") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "A2") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ２") = True Then
+                    If Regex.IsMatch(Line, "A1") = True Or Regex.IsMatch(Line, "Ａ１") = True Or Regex.IsMatch(Line, "A2") = True Or Regex.IsMatch(Line, "Ａ２") = True Then
                         If Line.IndexOf("1/") > -1 And Line.IndexOf("1/") = Line.LastIndexOf("1/") Then
                             FielNmae = "/"
                             If Line.IndexOf("0(") = -1 And Line.IndexOf("0 (") = -1 And Right(Line, 1) = ")" And Right(Line, 3) <> "A1)" And Right(Line, 3) <> "A2)" Then
@@ -1805,7 +1805,7 @@ Public Class Form1
                     End If
 
                     ' Runs on Line as already edited by the A1/A2 pass above.
-                    If Text.RegularExpressions.Regex.IsMatch(Line, "A3") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ３") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "A4") = True Or Text.RegularExpressions.Regex.IsMatch(Line, "Ａ４") = True Then
+                    If Regex.IsMatch(Line, "A3") = True Or Regex.IsMatch(Line, "Ａ３") = True Or Regex.IsMatch(Line, "A4") = True Or Regex.IsMatch(Line, "Ａ４") = True Then
                         If Line.IndexOf("1/") > -1 And Line.IndexOf("1/") = Line.LastIndexOf("1/") Then
                             FielNmae = "/"
                             If Line.IndexOf("0(") = -1 And Line.IndexOf("0 (") = -1 And Right(Line, 1) = ")" And Right(Line, 3) <> "A3)" And Right(Line, 3) <> "A4)" Then
@@ -2032,4 +2032,16 @@ Public Class Form1
         ReDim Hairetsu.sArrayD(0)
         ReDim Hairetsu.sArrayD2(0)
     End Sub
+
+    ''' <summary>
+    ''' The string functions that the bare Left and Right calls in this form mean; without these,
+    ''' the names bind to the form's own Left and Right properties.
+    ''' </summary>
+    Private Shadows Function Left(ByVal str As String, ByVal Length As Integer) As String
+        Return Strings.Left(str, Length)
+    End Function
+
+    Private Shadows Function Right(ByVal str As String, ByVal Length As Integer) As String
+        Return Strings.Right(str, Length)
+    End Function
 End Class
