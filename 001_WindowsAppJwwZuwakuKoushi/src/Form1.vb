@@ -1978,7 +1978,7 @@ Public Class Form1
                             End If
                         ElseIf Line.IndexOf("図示") > -1 Then
                             FielNmae = "示"
-                            Line = Left(Line, Line.IndexOf(FielNmae) - 1) & A1_2_Scl
+                            Line = Left(Line, Line.IndexOf(FielNmae) - 1) & A3_4_Scl
                             iKeta = 0
                             For Each st In StrngSep(Line)
                                 Scl(iKeta) = st
