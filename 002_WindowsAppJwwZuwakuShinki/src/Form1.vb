@@ -2081,7 +2081,7 @@ Public Class Form1
                         ElseIf Separator.IndexOf("図示") > -1 Then
 
                             CndName = "示"
-                            Separator = Strings.Left(Separator, Separator.IndexOf(CndName) - 1) & A1_2_Scl
+                            Separator = Strings.Left(Separator, Separator.IndexOf(CndName) - 1) & A3_4_Scl
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
                                 sString(i3) = sidx
