@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Answers the modal dialogs that a form opens while a test drives it: a Forms timer, ticking in
 ''' the dialog's own message loop, notes each message box and closes it with the next answer
-''' queued (OK when none is), and hands any other new form to OnForm.
+''' queued (OK when none is), and hands any other modal form to OnForm.
 ''' </summary>
 Friend Class Dialogs
     Implements IDisposable
@@ -16,15 +16,12 @@ Friend Class Dialogs
         For Each a In answers
             Me.Answers.Enqueue(a)
         Next
-        For Each f As Form In Application.OpenForms
-            Known.Add(f)
-        Next
         Ticker.Start()
     End Sub
 
     Private Sub Tick(sender As Object, e As EventArgs) Handles Ticker.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-            If Not f.Visible OrElse Not Known.Add(f) Then Continue For
+            If Not f.Visible OrElse Not f.Modal OrElse Not Known.Add(f) Then Continue For
             Dim text = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
             If text Is Nothing Then
                 If OnForm IsNot Nothing Then OnForm(f)
