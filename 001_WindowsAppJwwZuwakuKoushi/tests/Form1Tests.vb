@@ -1,4 +1,3 @@
-Imports WindowsAppJwwZuwakuKoushi
 
 ''' <summary>
 ''' Drives the real Form1 as the program starts it: the data files lie in a folder of the test's
@@ -6,26 +5,17 @@ Imports WindowsAppJwwZuwakuKoushi
 ''' are answered by Dialogs.
 ''' </summary>
 Public Class Form1Tests
-    Implements IDisposable
+    Inherits FormTest
 
-    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-    Private ReadOnly Shown As New List(Of Form)
     Private Const Scales As String = "hs 100 100 100 100 100 100 100 100 100 100 100 100 100 100 100 100"
     Private Shared ReadOnly Drawing As String() = {"hq", "file C:\jww\101平面図.jww", Scales, "hzs 420", "lg1", "ly5", "#",
         "ch 1000 300 350 0 ""1階平面図", "ch 20000 300 350 0 ""A3 1/200", " 0 0 1000 1000"}
 
     Public Sub New()
-        Directory.CreateDirectory(Folder)
-        Hairetsu.sFilePathD = Place("DATA.ini", File.ReadAllLines(Path.Combine(AppContext.BaseDirectory, "DATA.ini")))
-        Hairetsu.sFilePathD2 = Place("DATA2.ini", File.ReadAllLines(Path.Combine(AppContext.BaseDirectory, "DATA2.ini")))
+        Hairetsu.sFilePathD = PlaceShipped("DATA.ini")
+        Hairetsu.sFilePathD2 = PlaceShipped("DATA2.ini")
         Hairetsu.sFilePathJ = Place("jwc_temp.txt", Drawing)
     End Sub
-
-    Private Function Place(name As String, ParamArray lines() As String) As String
-        Dim file = Path.Combine(Folder, name)
-        IO.File.WriteAllLines(file, lines)
-        Return file
-    End Function
 
     ''' <summary>DATA2.ini with the shipped group, layer, colour, line type and text kind.</summary>
     Private Sub Settings(type As Integer, digits As Integer, name As String, scale As String)
@@ -37,10 +27,6 @@ Public Class Form1Tests
         Shown.Add(form)
         form.Show()
         Return form
-    End Function
-
-    Private Function Written() As String()
-        Return File.ReadAllLines(Hairetsu.sFilePathJ)
     End Function
 
     <Fact>
@@ -178,12 +164,5 @@ Public Class Form1Tests
             Assert.Empty(dialogs.Messages)
         End Using
         Assert.Contains("lgb", Written())
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each form In Shown
-            form.Dispose()
-        Next
-        Directory.Delete(Folder, True)
     End Sub
 End Class

@@ -1,4 +1,3 @@
-Imports WindowsAppJwwZuwakuShinki
 
 ''' <summary>
 ''' Drives the real Form1 and Form2 as the program starts them: the data files lie in a folder of
@@ -6,30 +5,18 @@ Imports WindowsAppJwwZuwakuShinki
 ''' answers the message boxes and hands Form2 to the test when Form1 shows it.
 ''' </summary>
 Public Class Form1Tests
-    Implements IDisposable
+    Inherits FormTest
 
-    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-    Private ReadOnly Shown As New List(Of Form)
     Private Const Scales As String = "hs 100 100 100 100 100 100 100 100 100 100 100 100 100 100 100 100"
     Private Shared ReadOnly Drawing As String() = {"hq", "file C:\jww\101平面図.jww", Scales, "hzs 420", "lg1", "ly5", "#",
         "ch 1000 300 350 0 ""1階平面図", " 0 0 1000 1000"}
 
     Public Sub New()
-        Directory.CreateDirectory(Folder)
-        For Each name In {"DATA.ini", "DATA2.ini", "DATA4.ini"}
-            Place(name, File.ReadAllLines(Path.Combine(AppContext.BaseDirectory, name)))
-        Next
-        Hairetsu.sFilePathD = Path.Combine(Folder, "DATA.ini")
-        Hairetsu.sFilePathD2 = Path.Combine(Folder, "DATA2.ini")
-        Hairetsu.sFilePathD4 = Path.Combine(Folder, "DATA4.ini")
+        Hairetsu.sFilePathD = PlaceShipped("DATA.ini")
+        Hairetsu.sFilePathD2 = PlaceShipped("DATA2.ini")
+        Hairetsu.sFilePathD4 = PlaceShipped("DATA4.ini")
         Hairetsu.sFilePathJ = Place("jwc_temp.txt", Drawing)
     End Sub
-
-    Private Function Place(name As String, ParamArray lines() As String) As String
-        Dim file = Path.Combine(Folder, name)
-        IO.File.WriteAllLines(file, lines)
-        Return file
-    End Function
 
     ''' <summary>DATA2.ini with the shipped colour, line type and text kind.</summary>
     Private Sub Settings(type As Integer, scale As String, Optional group As String = "0", Optional layer As String = "0")
@@ -41,10 +28,6 @@ Public Class Form1Tests
         Shown.Add(form)
         form.Show()
         Return form
-    End Function
-
-    Private Function Written() As String()
-        Return File.ReadAllLines(Hairetsu.sFilePathJ)
     End Function
 
     ''' <summary>Answers Form2 with the button given, after noting what it offered.</summary>
@@ -189,12 +172,5 @@ Public Class Form1Tests
         End Using
         Assert.Equal(answer = DialogResult.Yes, offered.Any())
         Assert.Equal(answer = DialogResult.Yes, Written().Contains("lc1"))
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each form In Shown
-            form.Dispose()
-        Next
-        Directory.Delete(Folder, True)
     End Sub
 End Class
