@@ -1,4 +1,3 @@
-
 ''' <summary>
 ''' Drives the real Form1 as the program starts it: the data files lie in a folder of the test's
 ''' own, Show runs Form1_Load, the buttons are pressed with PerformClick and the message boxes
