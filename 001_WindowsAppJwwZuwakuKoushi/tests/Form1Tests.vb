@@ -85,7 +85,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub CancelLeavesDataFileAsItWas()
-        Using dialogs As New Dialogs()
+        Using New Dialogs()
             Dim form = Open()
             form.Button2.PerformClick()
             Assert.False(form.Visible)

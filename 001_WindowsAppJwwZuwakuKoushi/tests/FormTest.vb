@@ -13,9 +13,9 @@ Public MustInherit Class FormTest
     End Sub
 
     Protected Function Place(name As String, ParamArray lines() As String) As String
-        Dim file = Path.Combine(Folder, name)
-        IO.File.WriteAllLines(file, lines)
-        Return file
+        Dim target = Path.Combine(Folder, name)
+        File.WriteAllLines(target, lines)
+        Return target
     End Function
 
     ''' <summary>Places the copy of a data file that the build put beside the program.</summary>
