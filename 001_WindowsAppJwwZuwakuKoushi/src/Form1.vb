@@ -117,6 +117,7 @@ Public Class Form1
         If UBound(Hairetsu.sArrayD) < 1 Then
             MessageBox.Show("図面枠が登録されていません。" & vbCrLf & "作業を中止します。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.Close()
+            Exit Sub
         End If
 
         '------------表題欄設定読み込み---------------
@@ -214,10 +215,10 @@ Public Class Form1
 
                 Dim sArrayfile() As String = Split(Line, "\")
                 For Each f As String In sArrayfile
-                    ' Takes the path part that ends in "jww" and contains a dot, skipping a folder
-                    ' named exactly "jww". For example, `C:\jww\101平面図.jww` gives "101平面図". If
-                    ' several parts qualify, the last one wins.
-                    If f <> "jww" AndAlso (Right(f, 3) = "jww" And f.IndexOf(".") > -1) Then
+                    ' Takes the path part that ends in "jww", in any case, and contains a dot,
+                    ' skipping a folder named exactly "jww". For example, `C:\jww\101平面図.jww` gives
+                    ' "101平面図". If several parts qualify, the last one wins.
+                    If f <> "jww" AndAlso (LCase(Right(f, 3)) = "jww" And f.IndexOf(".") > -1) Then
                         sPath = f.ToString
                         Hairetsu.FileName = Left(sPath, sPath.IndexOf("."))
                     End If
@@ -359,9 +360,7 @@ Public Class Form1
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
-                            ' This limit divides by iScale only, not by 6, so it is six times the
-                            ' limit used in the other tests.
-                            If (Scl(1)) < (ZmnSize / iScale) Then
+                            If (Scl(1)) < (ZmnSize / iScale / 6) Then
                                 ' Order of checks: "図示" first, then the three dash forms, then
                                 ' "1/". The first that matches decides what goes into the box.
                                 If Regex.IsMatch(Line, "図示") = True Then
@@ -562,11 +561,10 @@ Public Class Form1
             i = i + 1
         Next
 
-        ' Division binds before subtraction, so this evaluates iScale - (1 / group scale) <
-        ' 0.0001. With iScale 0.01 and a group scale of 100 the result is 0, and the frame is
-        ' written without asking. With iScale 1 and a group scale of 100 the result is 0.99, and
-        ' the user is asked.
-        If iScale - 1 / iSclA(iGrpNmb) < 0.0001 Then
+        ' The frame scale matches when it lies within 0.0001 of 1 / group scale. With iScale 0.01
+        ' and a group scale of 100 the frame is written without asking. With iScale 1, or 0.005,
+        ' and a group scale of 100 the user is asked.
+        If Math.Abs(iScale - 1 / iSclA(iGrpNmb)) < 0.0001 Then
             ZmnNmae = ComboBox1.Text
             ' The boxes copied follow the frame type: 0/1 and 6 use TextBox2, 2/3 use TextBox3,
             ' and 4/5 use both.
@@ -671,7 +669,7 @@ Public Class Form1
         ReDim Preserve strLinesArray(Cnt + 1)
         Cnt = UBound(strLinesArray)
 
-        strLinesArray(Cnt) = "lt" & 1
+        strLinesArray(Cnt) = "lt" & sTrkLt
         ReDim Preserve strLinesArray(Cnt + 1)
         Cnt = UBound(strLinesArray)
 
@@ -694,6 +692,7 @@ Public Class Form1
         If DBase < 1 Then
             MessageBox.Show("図面枠が登録されていません。" & vbCrLf & "作業を中止します。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Application.Exit()
+            Exit Sub
         End If
 
         Dim iCng As Integer
@@ -743,7 +742,7 @@ Public Class Form1
                     If (Scl(1)) < (ZmnSize / iScale / 6) Then
                         iTxtcng = 1
                     End If
-                ElseIf Regex.IsMatch(Line, GetZmnNmae) Then
+                ElseIf Regex.IsMatch(Line, Regex.Escape(GetZmnNmae)) Then
                     FielNmae = """"
                     Line = Left(Line, Line.IndexOf(FielNmae) + 1) & ZmnNmae
 
@@ -1086,7 +1085,7 @@ Public Class Form1
                             If (Scl(1)) < (ZmnSize / iScale / 6) Then
                                 iCng = 1
                             End If
-                        ElseIf Line.IndexOf("1／") > -1 And Line.IndexOf("1／") = Line.LastIndexOf("1／") Then
+                        ElseIf Line.IndexOf("１／") > -1 And Line.IndexOf("１／") = Line.LastIndexOf("１／") Then
                             FielNmae = "／"
                             If Line.IndexOf("0(") = -1 And Line.IndexOf("0 (") = -1 And Right(Line, 1) = ")" And Right(Line, 3) <> "A3)" And Right(Line, 3) <> "A4)" Then
                                 Line = Left(Line, Line.IndexOf(FielNmae) - 1) & A3_4_Scl & ")"
@@ -1429,7 +1428,7 @@ Public Class Form1
                         If (Scl(1)) < (ZmnSize / iScale / 6) Then
                             iCng = 1
                         End If
-                    ElseIf Line.IndexOf("1：") > -1 And Line.IndexOf("A1:") = -1 And Line.IndexOf("1：") = Line.LastIndexOf("1：") Then
+                    ElseIf Line.IndexOf("1：") > -1 And Line.IndexOf("A1：") = -1 And Line.IndexOf("1：") = Line.LastIndexOf("1：") Then
                         FielNmae = "："
                         If Line.IndexOf("0(") = -1 And Line.IndexOf("0 (") = -1 And Right(Line, 1) = ")" Then
                             Line = Left(Line, Line.IndexOf(FielNmae) - 1) & A1_2_Scl & ")"
@@ -1446,7 +1445,7 @@ Public Class Form1
                         If (Scl(1)) < (ZmnSize / iScale / 6) Then
                             iCng = 1
                         End If
-                    ElseIf Line.IndexOf("１：") > -1 And Line.IndexOf("Ａ１:") = -1 And Line.IndexOf("１：") = Line.LastIndexOf("１：") Then
+                    ElseIf Line.IndexOf("１：") > -1 And Line.IndexOf("Ａ１：") = -1 And Line.IndexOf("１：") = Line.LastIndexOf("１：") Then
                         FielNmae = "："
                         If Line.IndexOf("0(") = -1 And Line.IndexOf("0 (") = -1 And Right(Line, 1) = ")" Then
                             Line = Left(Line, Line.IndexOf(FielNmae) - 1) & A1_2_Scl & ")"

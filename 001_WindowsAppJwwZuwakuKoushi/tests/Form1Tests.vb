@@ -104,13 +104,14 @@ Public Class Form1Tests
     End Sub
 
     <Theory>
-    <InlineData("101_平面図", 3, "平面図")>
-    <InlineData("ABC平面図", 3, "ABC平面図")>
-    <InlineData("ABCD平面図", 4, "平面図")>
+    <InlineData("101_平面図.jww", 3, "平面図")>
+    <InlineData("ABC平面図.jww", 3, "ABC平面図")>
+    <InlineData("ABCD平面図.jww", 4, "平面図")>
+    <InlineData("ABCD立面図.JWW", 4, "立面図")>
     Public Sub FileNameLosesDigitsAsSettingsSay(name As String, digits As Integer, expected As String)
         Settings(0, digits, "図面名", "0.01")
         Dim lines = Drawing.ToArray()
-        lines(1) = "file C:\jww\" & name & ".jww"
+        lines(1) = "file C:\jww\" & name
         Place("jwc_temp.txt", lines)
         Using New Dialogs()
             Dim form = Open()
@@ -141,10 +142,11 @@ Public Class Form1Tests
     End Sub
 
     <Theory>
-    <InlineData(DialogResult.Yes)>
-    <InlineData(DialogResult.No)>
-    Public Sub ScaleQuestionDecidesWhetherToWrite(answer As DialogResult)
-        Settings(0, 3, "図面名", "")
+    <InlineData(DialogResult.Yes, "")>
+    <InlineData(DialogResult.No, "")>
+    <InlineData(DialogResult.No, "0.005")>
+    Public Sub ScaleQuestionDecidesWhetherToWrite(answer As DialogResult, scale As String)
+        Settings(0, 3, "図面名", scale)
         Using dialogs As New Dialogs(answer)
             Dim form = Open()
             form.Button1.PerformClick()
@@ -152,6 +154,16 @@ Public Class Form1Tests
             Assert.Equal(answer = DialogResult.No, form.Visible)
         End Using
         Assert.Equal(answer = DialogResult.Yes, Written().Contains("hd"))
+    End Sub
+
+    <Fact>
+    Public Sub FullWidthA3RatioTakesTheA3Scale()
+        Settings(2, 3, "図面名", "0.01")
+        Place("DATA.ini", "hq", "ch 35000 1000 250 0 ""A3 １／100")
+        Using New Dialogs()
+            Open().Button1.PerformClick()
+        End Using
+        Assert.Contains("ch 35000 1000 250 0 ""A3 1/200", Written())
     End Sub
 
     <Fact>
