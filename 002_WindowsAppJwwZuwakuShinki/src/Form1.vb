@@ -110,6 +110,7 @@ Public Class Form1
                    MessageBoxButtons.OK,
                    MessageBoxIcon.Error)
             Close()
+            Exit Sub
         End If
 
         Dim sArrayD4() As String
@@ -218,7 +219,7 @@ Public Class Form1
                 Dim values As String() = Split(s, "\")
                 For Each sidx As String In values
                     If sidx <> "jww" Then
-                        If Strings.Right(sidx, 3) = "jww" And sidx.IndexOf(".") > -1 Then
+                        If LCase(Strings.Right(sidx, 3)) = "jww" And sidx.IndexOf(".") > -1 Then
                             Dim sidxString As String = sidx.ToString
                             FileName = Strings.Left(sidxString, sidxString.IndexOf("."))
                         End If
@@ -345,18 +346,15 @@ Public Class Form1
                 iLayerG = Val(sTrkG)
             End If
 
-            ' The difference is signed, so the check passes whenever iScale is below 1/scale +
-            ' 0.0001, not only when the two are close. Example: iScale 0.01 with group scale 100
-            ' gives 0.01 - 0.01 = 0 and passes, and iScale 0.02 gives 0.01 and fails. A group
-            ' scale of 0 makes 1/0 positive infinity in Double arithmetic, so the difference is
-            ' negative infinity and the check passes.
-            If iScale - 1 / sArrayG_Scl(iLayerG) < 0.0001 Then
+            ' The check passes when iScale lies within 0.0001 of 1/scale. Example: iScale 0.01
+            ' with group scale 100 passes, and iScale 0.02 or 0.005 fails. A group scale of 0
+            ' makes 1/0 positive infinity in Double arithmetic, so the check fails.
+            If Math.Abs(iScale - 1 / sArrayG_Scl(iLayerG)) < 0.0001 Then
 
                 Dim iScaleTmp As Double
-                ' The proposed scale is always taken from entry 0 of the hs values, not from entry
-                ' iLayerG. Example: with "hs 50 100 ..." the dialog offers 1/50 whichever group
-                ' was chosen.
-                iScaleTmp = sArrayG_Scl(0)
+                ' The proposed scale is taken from the chosen group's entry of the hs values.
+                ' Example: with "hs 50 100 ..." the dialog offers 1/100 for group 1.
+                iScaleTmp = sArrayG_Scl(iLayerG)
 
                 If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
 
@@ -423,7 +421,7 @@ Public Class Form1
                 ' OK again.
                 If MessageBox.Show("登録図枠と縮尺が異なりますが宜しいですか？", "注意", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes Then
                     Dim iScaleTmp As Double
-                    iScaleTmp = sArrayG_Scl(0)
+                    iScaleTmp = sArrayG_Scl(iLayerG)
 
                     If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
 
@@ -487,10 +485,10 @@ Public Class Form1
         ' Same check and dialog flow as the registered-group branch above, but iLayerG here comes
         ' from the group typed in TextBox1, or from the current group when that entry was
         ' rejected.
-        If iScale - 1 / sArrayG_Scl(iLayerG) < 0.0001 Then
+        If Math.Abs(iScale - 1 / sArrayG_Scl(iLayerG)) < 0.0001 Then
 
             Dim iScaleTmp As Double
-            iScaleTmp = sArrayG_Scl(0)
+            iScaleTmp = sArrayG_Scl(iLayerG)
 
             If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
 
@@ -548,7 +546,7 @@ Public Class Form1
             If MessageBox.Show("登録図枠と縮尺が異なりますが宜しいですか？", "注意", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes Then
 
                 Dim iScaleTmp As Double
-                iScaleTmp = sArrayG_Scl(0)
+                iScaleTmp = sArrayG_Scl(iLayerG)
 
                 If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
 
@@ -626,7 +624,7 @@ Public Class Form1
         ' field.
         Dim CndName As String
         Dim A1_4_SclFlg As Integer
-        Dim sString() As String
+        Dim sString(4) As String
         Dim ZmnNmaeDfind As Integer
         Dim sArrayJ() As String
         sArrayJ = File.ReadAllLines(sFilePathJ, System.Text.Encoding.Default)
@@ -682,8 +680,7 @@ Public Class Form1
         sArrayJ(LastNum) = "lc" & sTrkLc
         ReDim Preserve sArrayJ(LastNum + 1)
         LastNum = UBound(sArrayJ)
-        ' The line type is always written as lt1.
-        sArrayJ(LastNum) = "lt" & 1
+        sArrayJ(LastNum) = "lt" & sTrkLt
         ReDim Preserve sArrayJ(LastNum + 1)
         LastNum = UBound(sArrayJ)
         sArrayJ(LastNum) = "cn" & sTrkCn
@@ -700,6 +697,7 @@ Public Class Form1
                    MessageBoxButtons.OK,
                    MessageBoxIcon.Error)
             Application.Exit()
+            Exit Sub
         End If
 
         Dim A1_4_ZmnNmae As Integer
@@ -747,12 +745,10 @@ Public Class Form1
 
                     If sString(1) < ZmnSize / iScale / 6 Then A1_4_ZmnNmae = 1
 
-                ElseIf Regex.IsMatch(Separator, GetZmnNmae) Then
+                ElseIf Regex.IsMatch(Separator, Regex.Escape(GetZmnNmae)) Then
 
-                    ' The registered name is used as a regular expression, not as plain text.
-                    ' Regex metacharacters in it take effect, and an invalid pattern makes IsMatch
-                    ' throw ArgumentException. In this branch the flag ends up 1 regardless of the
-                    ' position test.
+                    ' The registered name is found anywhere in the line, as plain text. In this
+                    ' branch the flag ends up 1 regardless of the position test.
                     CndName = """"
                     Separator = Strings.Left(Separator, Separator.IndexOf(CndName) + 1) & ZmnNmae
                     If sString(1) < ZmnSize / iScale / 6 Then A1_4_ZmnNmae = 1
@@ -1123,7 +1119,7 @@ Public Class Form1
                             Next
                             If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
-                        ElseIf Separator.IndexOf("1／") > -1 And Separator.IndexOf("1／") = Separator.LastIndexOf("1／") Then
+                        ElseIf Separator.IndexOf("１／") > -1 And Separator.IndexOf("１／") = Separator.LastIndexOf("１／") Then
 
                             CndName = "／"
 
@@ -1487,7 +1483,7 @@ Public Class Form1
                         Next
                         If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
-                    ElseIf Separator.IndexOf("1：") > -1 And Separator.IndexOf("A1:") = -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
+                    ElseIf Separator.IndexOf("1：") > -1 And Separator.IndexOf("A1：") = -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
 
                         CndName = "："
 
@@ -1505,7 +1501,7 @@ Public Class Form1
                         Next
                         If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
-                    ElseIf Separator.IndexOf("１：") > -1 And Separator.IndexOf("Ａ１:") = -1 And Separator.IndexOf("１：") = Separator.LastIndexOf("１：") Then
+                    ElseIf Separator.IndexOf("１：") > -1 And Separator.IndexOf("Ａ１：") = -1 And Separator.IndexOf("１：") = Separator.LastIndexOf("１：") Then
 
                         CndName = "："
 
@@ -1847,7 +1843,7 @@ Public Class Form1
                         Next
                         If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
-                    ElseIf Separator.IndexOf("1/") > -1 And Separator.IndexOf("1/") > -1 = Separator.LastIndexOf("1/") > -1 And Strings.Left(Separator.Remove(0, Separator.IndexOf("""") + 1), 1) = "1" Then
+                    ElseIf Separator.IndexOf("1/") > -1 And Separator.IndexOf("1/") = Separator.LastIndexOf("1/") And Strings.Left(Separator.Remove(0, Separator.IndexOf("""") + 1), 1) = "1" Then
 
                         ' Handles lines whose text starts with "1" right after the first quote,
                         ' and gives them A3_4_Scl. Example: ""1/50" is cut to the quote, which

@@ -158,10 +158,40 @@ Public Class Form1Tests
     End Sub
 
     <Theory>
-    <InlineData(DialogResult.Yes)>
-    <InlineData(DialogResult.No)>
-    Public Sub ScaleQuestionDecidesWhetherToGoOn(answer As DialogResult)
-        Settings(0, "")
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub ProposedScaleIsTheGroupsOwn(registered As Boolean)
+        Settings(0, "0.005", "2")
+        Place("DATA4.ini", If(registered, "1", "0"))
+        Place("jwc_temp.txt", "hq", "hs 100 100 200 100 100 100 100 100 100 100 100 100 100 100 100 100", "hzs 420", "lg1", "ly5", "#")
+        Dim offered As New List(Of String)
+        Using dialogs = Answer(New Dialogs(), offered, False)
+            Dim form = Open()
+            form.TextBox1.Text = "2"
+            form.Button1.PerformClick()
+            Assert.Empty(dialogs.Messages)
+        End Using
+        Assert.Equal("1/200", offered(1))
+    End Sub
+
+    <Theory>
+    <InlineData(4, "A1 1/100|A3 1/200", "hq", "ch 35000 500 250 0 ""A1 1/50", "ch 35000 1000 250 0 ""A3 図示")>
+    <InlineData(0, "平面図|A1 1/100", "ch 30000 1000 250 0 ""図面名", "ch 35000 500 250 0 ""A1 1/50")>
+    Public Sub FrameTextsGetNameAndScales(type As Integer, texts As String, ParamArray frame() As String)
+        Settings(type, "0.01")
+        Place("DATA.ini", frame)
+        Using Answer(New Dialogs(), New List(Of String), True)
+            Open().Button1.PerformClick()
+        End Using
+        Assert.Equal(texts.Split("|"c), Written().Where(Function(line) line.StartsWith("ch")).Select(Function(line) line.Substring(line.IndexOf("""") + 1)))
+    End Sub
+
+    <Theory>
+    <InlineData(DialogResult.Yes, "")>
+    <InlineData(DialogResult.No, "")>
+    <InlineData(DialogResult.No, "0.005")>
+    Public Sub ScaleQuestionDecidesWhetherToGoOn(answer As DialogResult, scale As String)
+        Settings(0, scale)
         Dim offered As New List(Of String)
         Using dialogs = Form1Tests.Answer(New Dialogs(answer), offered, True)
             Dim form = Open()
