@@ -8,19 +8,14 @@ Public Class Form1
     ''' Number of leading characters cut from the drawing file name; the rules are in Form1_Load.
     ''' </summary>
     Dim GetiKetaNum As Integer
-    Dim iUmekomi As Integer
     ''' <summary>
     ''' Scale from the fourth settings line, or 1 when that line is blank. Every text-position limit
     ''' is divided by it.
     ''' </summary>
     Dim iScale As Double
 
-    Dim A1_Match As Boolean
-    Dim A3_Match As Boolean
-
     Dim CndName As String
     Dim ZmnNmae As String
-    Dim PreZmnNmae As String
     Dim GetZmnNmae As String
     ''' <summary>
     ''' Group and layer written into the frame's "lg" and "ly" lines, so the frame lands on the
@@ -55,8 +50,6 @@ Public Class Form1
         Dim i As Integer
         Dim SpaceIndex(15) As Integer
         Dim LayerScale(15) As String
-        Dim iSclNumber As Integer
-        iSclNumber = sLayerScale.Length
         i = 0
         SpaceIndex(0) = sLayerScale.IndexOf(" ", 2)
         For i = 1 To 15
@@ -83,8 +76,6 @@ Public Class Form1
         Dim i As Integer
         Dim SpaceIndex(4) As Integer
         Dim LayerScale(4) As String
-        Dim iSclNumber As Integer
-        iSclNumber = sLayerScale.Length
         i = 0
         ' Searching from index 2 skips the two-letter tag, so the first hit is the space right
         ' after it.
@@ -137,7 +128,6 @@ Public Class Form1
         End If
         sTrkG = LineDaraA(4)
         sTrkY = LineDaraA(5)
-        sTrkY = LineDaraA(5)
         sTrkLc = LineDaraA(6)
         sTrkLt = LineDaraA(7)
         sTrkCn = LineDaraA(8)
@@ -148,12 +138,9 @@ Public Class Form1
         Dim i As Integer
         Dim Cnt As Integer
         Dim Line As String
-        Dim FileText As String
         Dim FielNmae As String
-        Dim sPath As String
         Dim iKeta As Integer
         Dim iUmekomi As Integer
-        Cnt = UBound(strLinesArray)
 
         Cnt = UBound(strLinesArray)
         For i = 0 To Cnt
@@ -187,10 +174,7 @@ Public Class Form1
         Next
 
         Dim sLayerScaleA() As String
-        Dim iLayerScaleAcount As Integer
         Dim iLayerScale As Integer
-        Dim SpaceIndex As Integer
-        Dim SClString As String
         Dim LayerScaleA() As String
         Cnt = UBound(strLinesArray)
         For i = 0 To Cnt
@@ -219,8 +203,7 @@ Public Class Form1
                     ' skipping a folder named exactly "jww". For example, `C:\jww\101平面図.jww` gives
                     ' "101平面図". If several parts qualify, the last one wins.
                     If f <> "jww" AndAlso (LCase(Right(f, 3)) = "jww" And f.IndexOf(".") > -1) Then
-                        sPath = f.ToString
-                        Hairetsu.FileName = Left(sPath, sPath.IndexOf("."))
+                        Hairetsu.FileName = Left(f, f.IndexOf("."))
                     End If
                 Next
 
@@ -526,7 +509,6 @@ Public Class Form1
         Dim i As Integer
         '----------------縮尺計算--------------
         Dim iSclA() As Double
-        Dim iSclNumber As Integer
         Dim iGrpNmb As Integer
 
         ReDim iSclA(15)
@@ -620,15 +602,8 @@ Public Class Form1
         Dim i As Integer
         Dim Cnt As Integer
         Dim Line As String
-        Dim FileText As String
         Dim FielNmae As String
         Dim iKeta As Integer
-        '----------------縮尺計算--------------
-        Dim iSclA() As Double
-        Dim iSclNumber As Integer
-        Dim iGrpNmb As Integer
-
-        ReDim iSclA(15)
 
         '----------------"Ｊ" 文字列編集--------------
         Dim strLinesArray() As String = IO.File.ReadAllLines(Hairetsu.sFilePathJ, System.Text.Encoding.Default)
@@ -641,7 +616,6 @@ Public Class Form1
         ReDim Preserve strLinesArray(Cnt - 1)
 
         Dim iUmekomi As Integer
-        Dim gp As Integer
 
 
         ' Same header rule as in Form1_Load: the first line starting with "#" ends the part that

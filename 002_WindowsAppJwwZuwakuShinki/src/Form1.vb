@@ -14,12 +14,8 @@ Public Class Form1
     ''' </summary>
     Private NewForm2 As Form2 = New Form2
     Private GetiKetaNum As Integer
-    Private iUmekomi As Integer
     Private iScale As Double
-    Private A1_Match As Boolean
-    Private A3_Match As Boolean
 
-    Private CndName As String
     Private ZmnNmae As String
     Private GetZmnNmae As String
 
@@ -43,11 +39,8 @@ Public Class Form1
     ''' default line "hs 100 ... 100 1" gives entries 0-14 of "100" and entry 15 of " 1".
     ''' </summary>
     Public Function LayerSep(sLayerScale As String) As String()
-        Dim LyrLngth As Integer
         Dim spcArray(15) As Integer
         Dim strArray(15) As String
-
-        LyrLngth = sLayerScale.Length
         Dim i As Integer = 0
         ' The search starts at index 2 so that it skips the two-letter tag and lands on the space
         ' right after it. Each later search starts one past the previous space.
@@ -76,11 +69,8 @@ Public Class Form1
     ''' "A1 1/50".
     ''' </summary>
     Public Function StrngSep(sLayerScale As String) As String()
-        Dim LyrLngth As Integer
         Dim spcArray(4) As Integer
         Dim strArray(4) As String
-
-        LyrLngth = sLayerScale.Length
         Dim i As Integer = 0
         spcArray(0) = sLayerScale.IndexOf(" ", 2)
         For i = 1 To 4
@@ -122,9 +112,9 @@ Public Class Form1
             ' Setting Checked raises CheckedChanged only when the value changes. Checking the box
             ' here therefore disables the text boxes, while leaving it unchecked keeps them
             ' enabled.
-            CheckBox1.Checked = 1
+            CheckBox1.Checked = True
         Else
-            CheckBox1.Checked = 0
+            CheckBox1.Checked = False
         End If
         Dim sArrayD2() As String
         sArrayD2 = File.ReadAllLines(sFilePathD2, System.Text.Encoding.Default)
@@ -220,8 +210,7 @@ Public Class Form1
                 For Each sidx As String In values
                     If sidx <> "jww" Then
                         If LCase(Strings.Right(sidx, 3)) = "jww" And sidx.IndexOf(".") > -1 Then
-                            Dim sidxString As String = sidx.ToString
-                            FileName = Strings.Left(sidxString, sidxString.IndexOf("."))
+                            FileName = Strings.Left(sidx, sidx.IndexOf("."))
                         End If
                     End If
                 Next sidx
@@ -2131,11 +2120,11 @@ Public Class Form1
     ''' </summary>
     Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox1.CheckedChanged
         If CheckBox1.Checked Then
-            TextBox1.Enabled = 0
-            TextBox2.Enabled = 0
+            TextBox1.Enabled = False
+            TextBox2.Enabled = False
         Else
-            TextBox1.Enabled = 1
-            TextBox2.Enabled = 1
+            TextBox1.Enabled = True
+            TextBox2.Enabled = True
 
         End If
     End Sub
