@@ -336,7 +336,7 @@ Public Class Form1
                 Select Case True
                     ' Frame types 0/1 fill the A1/A2 box, 2/3 the A3/A4 box, 6 a single box, and
                     ' 4/5 both boxes.
-                    Case Hairetsu.GetiSclTyp = 0 Or Hairetsu.GetiSclTyp = 1
+                    Case Hairetsu.GetiSclTyp = YOUSHI.A1 Or Hairetsu.GetiSclTyp = YOUSHI.A2
                         If Regex.IsMatch(Line, "A1") = True Or Regex.IsMatch(Line, "Ａ１") = True Or Regex.IsMatch(Line, "A2") = True Or Regex.IsMatch(Line, "Ａ２") = True Then
                             iKeta = 0
                             For Each st In StrngSep(sLayerScaleA(i))
@@ -378,7 +378,7 @@ Public Class Form1
                         ' Frames of type 0/1 lock the A3/A4 box, and Button1_Click reads only
                         ' TextBox2 for them.
                         TextBox3.Enabled = False
-                    Case Hairetsu.GetiSclTyp = 2 Or Hairetsu.GetiSclTyp = 3
+                    Case Hairetsu.GetiSclTyp = YOUSHI.A3 Or Hairetsu.GetiSclTyp = YOUSHI.A4
                         If Regex.IsMatch(Line, "A3") = True Or Regex.IsMatch(Line, "Ａ３") = True Or Regex.IsMatch(Line, "A4") = True Or Regex.IsMatch(Line, "Ａ４") = True Then
                             iKeta = 0
                             For Each st In StrngSep(sLayerScaleA(i))
@@ -414,7 +414,7 @@ Public Class Form1
                         End If
                         ' Frames of type 2/3 use TextBox3 alone.
                         TextBox2.Enabled = False
-                    Case Hairetsu.GetiSclTyp = 6
+                    Case Hairetsu.GetiSclTyp = YOUSHI.Non
                         If Regex.IsMatch(Line, "図示") = True Then
                             iKeta = 0
                             For Each st In StrngSep(sLayerScaleA(i))
@@ -443,7 +443,7 @@ Public Class Form1
                         Label2.Text = ""
                         Label3.Text = ""
                         TextBox3.Enabled = False
-                    Case Hairetsu.GetiSclTyp = 4 Or Hairetsu.GetiSclTyp = 5
+                    Case Hairetsu.GetiSclTyp = YOUSHI.A1A3 Or Hairetsu.GetiSclTyp = YOUSHI.A2A4
                         FielNmae = "/"
                         If Regex.IsMatch(Line, "A1") = True Or Regex.IsMatch(Line, "Ａ１") = True Or Regex.IsMatch(Line, "A2") = True Or Regex.IsMatch(Line, "Ａ２") = True Then
                             iKeta = 0
@@ -550,13 +550,13 @@ Public Class Form1
             ZmnNmae = ComboBox1.Text
             ' The boxes copied follow the frame type: 0/1 and 6 use TextBox2, 2/3 use TextBox3,
             ' and 4/5 use both.
-            If Hairetsu.GetiSclTyp = 0 Or Hairetsu.GetiSclTyp = 1 Then
+            If Hairetsu.GetiSclTyp = YOUSHI.A1 Or Hairetsu.GetiSclTyp = YOUSHI.A2 Then
                 A1_2_Scl = TextBox2.Text
-            ElseIf Hairetsu.GetiSclTyp = 2 Or Hairetsu.GetiSclTyp = 3 Then
+            ElseIf Hairetsu.GetiSclTyp = YOUSHI.A3 Or Hairetsu.GetiSclTyp = YOUSHI.A4 Then
                 A3_4_Scl = TextBox3.Text
-            ElseIf Hairetsu.GetiSclTyp = 6 Then
+            ElseIf Hairetsu.GetiSclTyp = YOUSHI.Non Then
                 A1_2_Scl = TextBox2.Text
-            ElseIf Hairetsu.GetiSclTyp = 4 Or Hairetsu.GetiSclTyp = 5 Then
+            ElseIf Hairetsu.GetiSclTyp = YOUSHI.A1A3 Or Hairetsu.GetiSclTyp = YOUSHI.A2A4 Then
                 A1_2_Scl = TextBox2.Text
                 A3_4_Scl = TextBox3.Text
             End If
@@ -569,13 +569,13 @@ Public Class Form1
             ' changes.
             If MessageBox.Show("登録図枠と現グループレイヤの縮尺が異なります。" & vbCrLf & "作業を続けますか？", "注意", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes Then
                 ZmnNmae = ComboBox1.Text
-                If Hairetsu.GetiSclTyp = 0 Or Hairetsu.GetiSclTyp = 1 Then
+                If Hairetsu.GetiSclTyp = YOUSHI.A1 Or Hairetsu.GetiSclTyp = YOUSHI.A2 Then
                     A1_2_Scl = TextBox2.Text
-                ElseIf Hairetsu.GetiSclTyp = 2 Or Hairetsu.GetiSclTyp = 3 Then
+                ElseIf Hairetsu.GetiSclTyp = YOUSHI.A3 Or Hairetsu.GetiSclTyp = YOUSHI.A4 Then
                     A3_4_Scl = TextBox3.Text
-                ElseIf Hairetsu.GetiSclTyp = 6 Then
+                ElseIf Hairetsu.GetiSclTyp = YOUSHI.Non Then
                     A1_2_Scl = TextBox2.Text
-                ElseIf Hairetsu.GetiSclTyp = 4 Or Hairetsu.GetiSclTyp = 5 Then
+                ElseIf Hairetsu.GetiSclTyp = YOUSHI.A1A3 Or Hairetsu.GetiSclTyp = YOUSHI.A2A4 Then
                     A1_2_Scl = TextBox2.Text
                     A3_4_Scl = TextBox3.Text
                 End If
@@ -733,7 +733,7 @@ Public Class Form1
 
             ' Scale replacement by frame type. Within a type the tests run in order, and only the
             ' first matching pattern edits the line.
-            If Hairetsu.GetiSclTyp = 0 Or Hairetsu.GetiSclTyp = 1 Then
+            If Hairetsu.GetiSclTyp = YOUSHI.A1 Or Hairetsu.GetiSclTyp = YOUSHI.A2 Then
                 If Left(Line, 2) = "ch" Then
                     If Regex.IsMatch(Line, "A1") = True Or Regex.IsMatch(Line, "Ａ１") = True Or Regex.IsMatch(Line, "A2") = True Or Regex.IsMatch(Line, "Ａ２") = True Then
                         ' Only a marker that occurs exactly once is replaced. Text with two "1/"
@@ -1038,7 +1038,7 @@ Public Class Form1
                         End If
                     End If
                 End If
-            ElseIf Hairetsu.GetiSclTyp = 2 Or Hairetsu.GetiSclTyp = 3 Then
+            ElseIf Hairetsu.GetiSclTyp = YOUSHI.A3 Or Hairetsu.GetiSclTyp = YOUSHI.A4 Then
                 If Left(Line, 2) = "ch" Then
                     If Regex.IsMatch(Line, "A3") = True Or Regex.IsMatch(Line, "Ａ３") = True Or Regex.IsMatch(Line, "A4") = True Or Regex.IsMatch(Line, "Ａ４") = True Then
                         If Line.IndexOf("1/") > -1 And Line.IndexOf("1/") = Line.LastIndexOf("1/") Then
@@ -1328,7 +1328,7 @@ Public Class Form1
                         End If
                     End If
                 End If
-            ElseIf Hairetsu.GetiSclTyp = 6 Then
+            ElseIf Hairetsu.GetiSclTyp = YOUSHI.Non Then
                 If Left(Line, 2) = "ch" Then
                     ' A single-scale frame replaces any lone scale marker without checking for a
                     ' paper size.
@@ -1449,7 +1449,7 @@ Public Class Form1
                         End If
                     End If
                 End If
-            ElseIf Hairetsu.GetiSclTyp = 4 Or Hairetsu.GetiSclTyp = 5 Then
+            ElseIf Hairetsu.GetiSclTyp = YOUSHI.A1A3 Or Hairetsu.GetiSclTyp = YOUSHI.A2A4 Then
                 ' Two-size frames make two passes over the same line: A1/A2 first, then A3/A4 on
                 ' the result.
                 If Left(Line, 2) = "ch" Then

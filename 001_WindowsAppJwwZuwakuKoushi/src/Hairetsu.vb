@@ -4,9 +4,9 @@ Module Hairetsu
     Public sArrayD() As String
     Public sArrayD2() As String
     Public sArrayD4() As String
-    ''GetiSclTyp　0が指定なし、1が挿入位置単位　2が線と点、3が図面全体、4サイズ変は直接の入力
-    'stDimSclData　取得スケールタイプ1の時の座標を格納
-    'Class_unit.Scaleが取得スケールタイプ1の時の倍率を格納
+    ''' <summary>
+    ''' Frame type from the first line of DATA2.ini, one of the YOUSHI values.
+    ''' </summary>
     Public GetiSclTyp As Integer
     Public FileName As String
     ''' <summary>

@@ -345,11 +345,11 @@ Public Class Form1
                 ' Example: with "hs 50 100 ..." the dialog offers 1/100 for group 1.
                 iScaleTmp = sArrayG_Scl(iLayerG)
 
-                If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
+                If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
 
                     NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
 
-                ElseIf GetiSclTyp = 2 Or GetiSclTyp = 3 Then
+                ElseIf GetiSclTyp = YOUSHI.A3 Or GetiSclTyp = YOUSHI.A4 Then
 
                     ' For types 2 and 3, a ZmnSize of "594" or "297" doubles the proposed scale.
                     ' Example: 100 gives "1/200".
@@ -361,11 +361,11 @@ Public Class Form1
                         NewForm2.TextBox3.Text = "1/" & iScaleTmp.ToString
 
                     End If
-                ElseIf GetiSclTyp = 6 Then
+                ElseIf GetiSclTyp = YOUSHI.Non Then
 
                     NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
 
-                ElseIf (GetiSclTyp = 4 Or GetiSclTyp = 5) Then
+                ElseIf (GetiSclTyp = YOUSHI.A1A3 Or GetiSclTyp = YOUSHI.A2A4) Then
                     ' Types 4 and 5 propose both scales, with the second one always doubled.
                     NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
                     NewForm2.TextBox3.Text = "1/" & (iScaleTmp * 2).ToString
@@ -384,13 +384,13 @@ Public Class Form1
 
                     ' Each scale type reads only the text boxes it filled. The other scale string
                     ' keeps whatever value it had before.
-                    If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
+                    If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
                         A1_2_Scl = NewForm2.TextBox2.Text
-                    ElseIf GetiSclTyp = 2 Or GetiSclTyp = 3 Then
+                    ElseIf GetiSclTyp = YOUSHI.A3 Or GetiSclTyp = YOUSHI.A4 Then
                         A3_4_Scl = NewForm2.TextBox3.Text
-                    ElseIf GetiSclTyp = 6 Then
+                    ElseIf GetiSclTyp = YOUSHI.Non Then
                         A1_2_Scl = NewForm2.TextBox2.Text
-                    ElseIf GetiSclTyp = 4 Or GetiSclTyp = 5 Then
+                    ElseIf GetiSclTyp = YOUSHI.A1A3 Or GetiSclTyp = YOUSHI.A2A4 Then
                         A1_2_Scl = NewForm2.TextBox2.Text
                         A3_4_Scl = NewForm2.TextBox3.Text
 
@@ -412,11 +412,11 @@ Public Class Form1
                     Dim iScaleTmp As Double
                     iScaleTmp = sArrayG_Scl(iLayerG)
 
-                    If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
+                    If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
 
                         NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
 
-                    ElseIf GetiSclTyp = 2 Or GetiSclTyp = 3 Then
+                    ElseIf GetiSclTyp = YOUSHI.A3 Or GetiSclTyp = YOUSHI.A4 Then
 
                         If ZmnSize = "594" Or ZmnSize = "297" Then
 
@@ -426,11 +426,11 @@ Public Class Form1
                             NewForm2.TextBox3.Text = "1/" & iScaleTmp.ToString
 
                         End If
-                    ElseIf GetiSclTyp = 6 Then
+                    ElseIf GetiSclTyp = YOUSHI.Non Then
 
                         NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
 
-                    ElseIf (GetiSclTyp = 4 Or GetiSclTyp = 5) Then
+                    ElseIf (GetiSclTyp = YOUSHI.A1A3 Or GetiSclTyp = YOUSHI.A2A4) Then
                         NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
                         NewForm2.TextBox3.Text = "1/" & (iScaleTmp * 2).ToString
 
@@ -444,13 +444,13 @@ Public Class Form1
 
                         ZmnNmae = NewForm2.TextBox1.Text
 
-                        If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
+                        If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
                             A1_2_Scl = NewForm2.TextBox2.Text
-                        ElseIf GetiSclTyp = 2 Or GetiSclTyp = 3 Then
+                        ElseIf GetiSclTyp = YOUSHI.A3 Or GetiSclTyp = YOUSHI.A4 Then
                             A3_4_Scl = NewForm2.TextBox3.Text
-                        ElseIf GetiSclTyp = 6 Then
+                        ElseIf GetiSclTyp = YOUSHI.Non Then
                             A1_2_Scl = NewForm2.TextBox2.Text
-                        ElseIf GetiSclTyp = 4 Or GetiSclTyp = 5 Then
+                        ElseIf GetiSclTyp = YOUSHI.A1A3 Or GetiSclTyp = YOUSHI.A2A4 Then
                             A1_2_Scl = NewForm2.TextBox2.Text
                             A3_4_Scl = NewForm2.TextBox3.Text
 
@@ -479,11 +479,11 @@ Public Class Form1
             Dim iScaleTmp As Double
             iScaleTmp = sArrayG_Scl(iLayerG)
 
-            If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
+            If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
 
                 NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
 
-            ElseIf GetiSclTyp = 2 Or GetiSclTyp = 3 Then
+            ElseIf GetiSclTyp = YOUSHI.A3 Or GetiSclTyp = YOUSHI.A4 Then
 
                 If ZmnSize = "594" Or ZmnSize = "297" Then
 
@@ -493,11 +493,11 @@ Public Class Form1
                     NewForm2.TextBox3.Text = "1/" & iScaleTmp.ToString
 
                 End If
-            ElseIf GetiSclTyp = 6 Then
+            ElseIf GetiSclTyp = YOUSHI.Non Then
 
                 NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
 
-            ElseIf (GetiSclTyp = 4 Or GetiSclTyp = 5) Then
+            ElseIf (GetiSclTyp = YOUSHI.A1A3 Or GetiSclTyp = YOUSHI.A2A4) Then
                 NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
                 NewForm2.TextBox3.Text = "1/" & (iScaleTmp * 2).ToString
 
@@ -511,13 +511,13 @@ Public Class Form1
 
                 ZmnNmae = NewForm2.TextBox1.Text
 
-                If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
+                If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
                     A1_2_Scl = NewForm2.TextBox2.Text
-                ElseIf GetiSclTyp = 2 Or GetiSclTyp = 3 Then
+                ElseIf GetiSclTyp = YOUSHI.A3 Or GetiSclTyp = YOUSHI.A4 Then
                     A3_4_Scl = NewForm2.TextBox3.Text
-                ElseIf GetiSclTyp = 6 Then
+                ElseIf GetiSclTyp = YOUSHI.Non Then
                     A1_2_Scl = NewForm2.TextBox2.Text
-                ElseIf GetiSclTyp = 4 Or GetiSclTyp = 5 Then
+                ElseIf GetiSclTyp = YOUSHI.A1A3 Or GetiSclTyp = YOUSHI.A2A4 Then
                     A1_2_Scl = NewForm2.TextBox2.Text
                     A3_4_Scl = NewForm2.TextBox3.Text
 
@@ -537,11 +537,11 @@ Public Class Form1
                 Dim iScaleTmp As Double
                 iScaleTmp = sArrayG_Scl(iLayerG)
 
-                If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
+                If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
 
                     NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
 
-                ElseIf GetiSclTyp = 2 Or GetiSclTyp = 3 Then
+                ElseIf GetiSclTyp = YOUSHI.A3 Or GetiSclTyp = YOUSHI.A4 Then
 
                     If ZmnSize = "594" Or ZmnSize = "297" Then
 
@@ -551,11 +551,11 @@ Public Class Form1
                         NewForm2.TextBox3.Text = "1/" & iScaleTmp.ToString
 
                     End If
-                ElseIf GetiSclTyp = 6 Then
+                ElseIf GetiSclTyp = YOUSHI.Non Then
 
                     NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
 
-                ElseIf (GetiSclTyp = 4 Or GetiSclTyp = 5) Then
+                ElseIf (GetiSclTyp = YOUSHI.A1A3 Or GetiSclTyp = YOUSHI.A2A4) Then
                     NewForm2.TextBox2.Text = "1/" & iScaleTmp.ToString
                     NewForm2.TextBox3.Text = "1/" & (iScaleTmp * 2).ToString
 
@@ -569,13 +569,13 @@ Public Class Form1
 
                     ZmnNmae = NewForm2.TextBox1.Text
 
-                    If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
+                    If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
                         A1_2_Scl = NewForm2.TextBox2.Text
-                    ElseIf GetiSclTyp = 2 Or GetiSclTyp = 3 Then
+                    ElseIf GetiSclTyp = YOUSHI.A3 Or GetiSclTyp = YOUSHI.A4 Then
                         A3_4_Scl = NewForm2.TextBox3.Text
-                    ElseIf GetiSclTyp = 6 Then
+                    ElseIf GetiSclTyp = YOUSHI.Non Then
                         A1_2_Scl = NewForm2.TextBox2.Text
-                    ElseIf GetiSclTyp = 4 Or GetiSclTyp = 5 Then
+                    ElseIf GetiSclTyp = YOUSHI.A1A3 Or GetiSclTyp = YOUSHI.A2A4 Then
                         A1_2_Scl = NewForm2.TextBox2.Text
                         A3_4_Scl = NewForm2.TextBox3.Text
 
@@ -751,7 +751,7 @@ Public Class Form1
             ' scale branches below.
             ReDim sString(4)
 
-            If GetiSclTyp = 0 Or GetiSclTyp = 1 Then
+            If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
 
                 If Strings.Left(Separator, 2) = "ch" Then
 
@@ -1084,7 +1084,7 @@ Public Class Form1
 
                 End If
 
-            ElseIf GetiSclTyp = 2 Or GetiSclTyp = 3 Then
+            ElseIf GetiSclTyp = YOUSHI.A3 Or GetiSclTyp = YOUSHI.A4 Then
 
                 If Strings.Left(Separator, 2) = "ch" Then
 
@@ -1395,7 +1395,7 @@ Public Class Form1
 
                 End If
 
-            ElseIf GetiSclTyp = 6 Then
+            ElseIf GetiSclTyp = YOUSHI.Non Then
                 ' SCALE=1/100
                 'ch"(A1)　縮尺　"1/100
                 If Strings.Left(Separator, 2) = "ch" Then
@@ -1523,7 +1523,7 @@ Public Class Form1
 
                 End If
 
-            ElseIf GetiSclTyp = 4 Or GetiSclTyp = 5 Then
+            ElseIf GetiSclTyp = YOUSHI.A1A3 Or GetiSclTyp = YOUSHI.A2A4 Then
 
                 ' Types 4 and 5 fill both scales: A1_2_Scl for A1/A2 lines, and A3_4_Scl for A3/A4
                 ' lines and for lines whose text starts with "1".
