@@ -15,8 +15,8 @@ Public Class Form1
     Dim iScale As Double
 
     Dim CndName As String
-    Dim ZmnNmae As String
-    Dim GetZmnNmae As String
+    Dim ZmnName As String
+    Dim GetZmnName As String
     ''' <summary>
     ''' Group and layer written into the frame's "lg" and "ly" lines, so the frame lands on the
     ''' drawing's current group and layer.
@@ -72,26 +72,26 @@ Public Class Form1
     ''' and any spaces inside the text. The line needs at least five spaces after the tag; otherwise
     ''' the indexes go wrong and Substring can throw.
     ''' </summary>
-    Public Function StrngSep(ByVal sLayerScale As String) As String()
+    Public Function StrngSep(ByVal sChLine As String) As String()
         Dim i As Integer
         Dim SpaceIndex(4) As Integer
-        Dim LayerScale(4) As String
+        Dim Fields(4) As String
         i = 0
         ' Searching from index 2 skips the two-letter tag, so the first hit is the space right
         ' after it.
-        SpaceIndex(0) = sLayerScale.IndexOf(" ", 2)
+        SpaceIndex(0) = sChLine.IndexOf(" ", 2)
         For i = 1 To 4
-            SpaceIndex(i) = sLayerScale.IndexOf(" ", (SpaceIndex(i - 1) + 1))
+            SpaceIndex(i) = sChLine.IndexOf(" ", (SpaceIndex(i - 1) + 1))
         Next
         For i = 0 To 3
             ' Field i is the text between space i and space i+1. For example, `ch 10 5 2 0 "A1
             ' 1/50"` gives "10", "5", "2", "0" and ` "A1 1/50"`.
-            LayerScale(i) = sLayerScale.Substring(SpaceIndex(i) + 1, SpaceIndex(i + 1) - SpaceIndex(i) - 1)
+            Fields(i) = sChLine.Substring(SpaceIndex(i) + 1, SpaceIndex(i + 1) - SpaceIndex(i) - 1)
         Next
         i = 4
         ' The last field starts at the fifth space, so it keeps that space and the opening quote.
-        LayerScale(i) = sLayerScale.Substring(SpaceIndex(i))
-        Return LayerScale
+        Fields(i) = sChLine.Substring(SpaceIndex(i))
+        Return Fields
     End Function
 
 
@@ -112,25 +112,25 @@ Public Class Form1
         End If
 
         '------------表題欄設定読み込み---------------
-        Dim LineDaraA() As String = IO.File.ReadAllLines(Hairetsu.sFilePathD2, System.Text.Encoding.Default)
+        Dim sArrayD2() As String = IO.File.ReadAllLines(Hairetsu.sFilePathD2, System.Text.Encoding.Default)
         ' Pads or cuts the settings to nine entries so indexes 0 to 8 always exist. Missing lines
         ' are Nothing, which VB compares equal to "".
-        ReDim Preserve LineDaraA(8)
-        Hairetsu.GetiSclTyp = LineDaraA(0)
+        ReDim Preserve sArrayD2(8)
+        Hairetsu.GetiSclTyp = sArrayD2(0)
         ' Implicit conversion to Integer, which throws on non-numeric text.
-        GetiKetaNum = LineDaraA(1)
-        GetZmnNmae = LineDaraA(2)
+        GetiKetaNum = sArrayD2(1)
+        GetZmnName = sArrayD2(2)
         ' A blank fourth line gives 1 instead of reaching CDbl, which throws on empty text.
-        If LineDaraA(3) = "" Then
+        If sArrayD2(3) = "" Then
             iScale = 1
         Else
-            iScale = CDbl(LineDaraA(3))
+            iScale = CDbl(sArrayD2(3))
         End If
-        sTrkG = LineDaraA(4)
-        sTrkY = LineDaraA(5)
-        sTrkLc = LineDaraA(6)
-        sTrkLt = LineDaraA(7)
-        sTrkCn = LineDaraA(8)
+        sTrkG = sArrayD2(4)
+        sTrkY = sArrayD2(5)
+        sTrkLc = sArrayD2(6)
+        sTrkLt = sArrayD2(7)
+        sTrkCn = sArrayD2(8)
 
         '------------全グループレイヤ読み込み---------------
         Dim strLinesArray() As String = IO.File.ReadAllLines(Hairetsu.sFilePathJ, System.Text.Encoding.Default)
@@ -173,9 +173,9 @@ Public Class Form1
             End If
         Next
 
-        Dim sLayerScaleA() As String
-        Dim iLayerScale As Integer
-        Dim LayerScaleA() As String
+        Dim sChLineA() As String
+        Dim iLastCh As Integer
+        Dim ChTextA() As String
         Cnt = UBound(strLinesArray)
         For i = 0 To Cnt
             Line = strLinesArray(i)
@@ -187,8 +187,8 @@ Public Class Form1
         Next
 
         ' One slot per file line is always enough, since at most every line is a "ch" line.
-        ReDim LayerScaleA(Cnt)
-        ReDim sLayerScaleA(Cnt)
+        ReDim ChTextA(Cnt)
+        ReDim sChLineA(Cnt)
         iUmekomi = 0
 
         Cnt = UBound(strLinesArray)
@@ -239,10 +239,10 @@ Public Class Form1
         Next
 
 
-        Dim BrockNmeCnt As Integer
+        Dim BlockFlg As Integer
 
-        iLayerScale = -1
-        BrockNmeCnt = 0
+        iLastCh = -1
+        BlockFlg = 0
 
         ' iUmekomi + i runs from the "#" line to the last line. With no "#" line iUmekomi is 0 and
         ' the whole file is scanned.
@@ -253,16 +253,16 @@ Public Class Form1
             ' one.
             FielNmae = """"
             If Left(Line, 2) = "ch" Then
-                iLayerScale = iLayerScale + 1
-                ' Keeps the text after the first double quote. sLayerScaleA keeps the whole line
+                iLastCh = iLastCh + 1
+                ' Keeps the text after the first double quote. sChLineA keeps the whole line
                 ' for StrngSep.
-                LayerScaleA(iLayerScale) = Line.Remove(0, Line.IndexOf(FielNmae) + 1)
-                sLayerScaleA(iLayerScale) = Line
+                ChTextA(iLastCh) = Line.Remove(0, Line.IndexOf(FielNmae) + 1)
+                sChLineA(iLastCh) = Line
             End If
             ' Only sets a flag. The warning is shown at the end of Form1_Load, after the form has
             ' been filled.
             If Left(Line, 2) = "BL" Then
-                BrockNmeCnt = 1
+                BlockFlg = 1
             End If
         Next
 
@@ -272,13 +272,13 @@ Public Class Form1
 
 
         ' -1 means no "ch" line was found, and the list and boxes stay empty.
-        If iLayerScale = -1 Then
+        If iLastCh = -1 Then
             MessageBox.Show("有効な文字データがありません。", "注意", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Else
             ' Cuts the arrays to the number of "ch" lines so AddRange gets no Nothing entries.
-            ReDim Preserve LayerScaleA(iLayerScale)
-            ReDim Preserve sLayerScaleA(iLayerScale)
-            ComboBox1.Items.AddRange(LayerScaleA)
+            ReDim Preserve ChTextA(iLastCh)
+            ReDim Preserve sChLineA(iLastCh)
+            ComboBox1.Items.AddRange(ChTextA)
             ' The file name goes last so it cannot shift the indexes that SelectedIndex relies on.
             If Hairetsu.FileName Is Nothing = False Then
                 ComboBox1.Items.Add(Hairetsu.FileName)
@@ -287,18 +287,18 @@ Public Class Form1
             ' Five slots, one per field StrngSep returns. Every parse below reuses them.
             ReDim Scl(4)
 
-            For i = 0 To iLayerScale
+            For i = 0 To iLastCh
                 Select Case True
                     ' Select Case True runs only the first case whose expression is True. A text
                     ' containing a listed drawing type never reaches the broader "図" case below.
-                    Case Regex.IsMatch(LayerScaleA(i), "図面リスト|案内図|敷地図|敷地情報図|配置図|特記仕様書|仕上表|工事区分|面積表|求積図|求積表|平面図|立面図|断面図|詳細図|矩計図|展開図|天井伏図|建具表|建具キープラン|家具キープラン|サインキープラン|ユニット図|家具図|サイン図|法規チェック図|外構図|整備図|現況図|撤去図|改修図|範囲図|参考図|設備図|電気図|EV図")
+                    Case Regex.IsMatch(ChTextA(i), "図面リスト|案内図|敷地図|敷地情報図|配置図|特記仕様書|仕上表|工事区分|面積表|求積図|求積表|平面図|立面図|断面図|詳細図|矩計図|展開図|天井伏図|建具表|建具キープラン|家具キープラン|サインキープラン|ユニット図|家具図|サイン図|法規チェック図|外構図|整備図|現況図|撤去図|改修図|範囲図|参考図|設備図|電気図|EV図")
                         ' Continue For also skips the broader case, so such text is not chosen at
                         ' all.
-                        If Regex.IsMatch(LayerScaleA(i), "による") Then
+                        If Regex.IsMatch(ChTextA(i), "による") Then
                             Continue For
                         End If
                         iKeta = 0
-                        For Each st In StrngSep(sLayerScaleA(i))
+                        For Each st In StrngSep(sChLineA(i))
                             Scl(iKeta) = st
                             iKeta = iKeta + 1
                         Next
@@ -307,39 +307,39 @@ Public Class Form1
                         ' With ZmnSize "420" and iScale 1 the limit is 420 / 1 / 6 = 70, so only
                         ' text whose second value is below 70 is taken as the name.
                         If (Scl(1)) < (ZmnSize / iScale / 6) Then
-                            CndName = LayerScaleA(i)
-                            ' Items were added in the order of LayerScaleA, and the file name was
+                            CndName = ChTextA(i)
+                            ' Items were added in the order of ChTextA, and the file name was
                             ' appended after them. Index i in the list is therefore the same text
-                            ' as LayerScaleA(i).
+                            ' as ChTextA(i).
                             ComboBox1.SelectedIndex = i
                             Exit For
                         End If
                     ' There is no Exit For here, unlike the case above. A later text that also
                     ' passes replaces this choice, and a hit in the first case still ends the
                     ' loop.
-                    Case Regex.IsMatch(LayerScaleA(i), "図") AndAlso Regex.IsMatch(LayerScaleA(i), "製図") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面名称") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面名") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図名") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図　名") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面番号") = False AndAlso Regex.IsMatch(LayerScaleA(i), "意匠図") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面管理") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面枠") = False AndAlso Regex.IsMatch(LayerScaleA(i), "設計図") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図面作成") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図示") = False AndAlso Regex.IsMatch(LayerScaleA(i), "図書") = False AndAlso Regex.IsMatch(LayerScaleA(i), "による") = False
+                    Case Regex.IsMatch(ChTextA(i), "図") AndAlso Regex.IsMatch(ChTextA(i), "製図") = False AndAlso Regex.IsMatch(ChTextA(i), "図面") = False AndAlso Regex.IsMatch(ChTextA(i), "図面名称") = False AndAlso Regex.IsMatch(ChTextA(i), "図面名") = False AndAlso Regex.IsMatch(ChTextA(i), "図名") = False AndAlso Regex.IsMatch(ChTextA(i), "図　名") = False AndAlso Regex.IsMatch(ChTextA(i), "図面番号") = False AndAlso Regex.IsMatch(ChTextA(i), "意匠図") = False AndAlso Regex.IsMatch(ChTextA(i), "図面管理") = False AndAlso Regex.IsMatch(ChTextA(i), "図面枠") = False AndAlso Regex.IsMatch(ChTextA(i), "設計図") = False AndAlso Regex.IsMatch(ChTextA(i), "図面作成") = False AndAlso Regex.IsMatch(ChTextA(i), "図示") = False AndAlso Regex.IsMatch(ChTextA(i), "図書") = False AndAlso Regex.IsMatch(ChTextA(i), "による") = False
                         iKeta = 0
-                        For Each st In StrngSep(sLayerScaleA(i))
+                        For Each st In StrngSep(sChLineA(i))
                             Scl(iKeta) = st
                             iKeta = iKeta + 1
                         Next
                         If (Scl(1)) < (ZmnSize / iScale / 6) Then
-                            CndName = LayerScaleA(i)
+                            CndName = ChTextA(i)
                             ComboBox1.SelectedIndex = i
                         End If
                 End Select
             Next
 
 
-            For i = 0 To iLayerScale
-                Line = LayerScaleA(i)
+            For i = 0 To iLastCh
+                Line = ChTextA(i)
                 Select Case True
                     ' Frame types 0/1 fill the A1/A2 box, 2/3 the A3/A4 box, 6 a single box, and
                     ' 4/5 both boxes.
                     Case Hairetsu.GetiSclTyp = YOUSHI.A1 Or Hairetsu.GetiSclTyp = YOUSHI.A2
                         If Regex.IsMatch(Line, "A1") = True Or Regex.IsMatch(Line, "Ａ１") = True Or Regex.IsMatch(Line, "A2") = True Or Regex.IsMatch(Line, "Ａ２") = True Then
                             iKeta = 0
-                            For Each st In StrngSep(sLayerScaleA(i))
+                            For Each st In StrngSep(sChLineA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
@@ -365,7 +365,7 @@ Public Class Form1
                             End If
                         ElseIf Regex.IsMatch(Line, "1/") = True And Line.IndexOf(")") = -1 And Line.IndexOf("）") = -1 Then
                             iKeta = 0
-                            For Each st In StrngSep(sLayerScaleA(i))
+                            For Each st In StrngSep(sChLineA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
@@ -381,7 +381,7 @@ Public Class Form1
                     Case Hairetsu.GetiSclTyp = YOUSHI.A3 Or Hairetsu.GetiSclTyp = YOUSHI.A4
                         If Regex.IsMatch(Line, "A3") = True Or Regex.IsMatch(Line, "Ａ３") = True Or Regex.IsMatch(Line, "A4") = True Or Regex.IsMatch(Line, "Ａ４") = True Then
                             iKeta = 0
-                            For Each st In StrngSep(sLayerScaleA(i))
+                            For Each st In StrngSep(sChLineA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
@@ -402,7 +402,7 @@ Public Class Form1
                             End If
                         ElseIf Regex.IsMatch(Line, "1/") = True And Line.IndexOf(")") = -1 And Line.IndexOf("）") = -1 Then
                             iKeta = 0
-                            For Each st In StrngSep(sLayerScaleA(i))
+                            For Each st In StrngSep(sChLineA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
@@ -417,7 +417,7 @@ Public Class Form1
                     Case Hairetsu.GetiSclTyp = YOUSHI.Non
                         If Regex.IsMatch(Line, "図示") = True Then
                             iKeta = 0
-                            For Each st In StrngSep(sLayerScaleA(i))
+                            For Each st In StrngSep(sChLineA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
@@ -428,7 +428,7 @@ Public Class Form1
                             End If
                         ElseIf Regex.IsMatch(Line, "1/") = True And Line.IndexOf(")") = -1 And Line.IndexOf("）") = -1 Then
                             iKeta = 0
-                            For Each st In StrngSep(sLayerScaleA(i))
+                            For Each st In StrngSep(sChLineA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
@@ -447,7 +447,7 @@ Public Class Form1
                         FielNmae = "/"
                         If Regex.IsMatch(Line, "A1") = True Or Regex.IsMatch(Line, "Ａ１") = True Or Regex.IsMatch(Line, "A2") = True Or Regex.IsMatch(Line, "Ａ２") = True Then
                             iKeta = 0
-                            For Each st In StrngSep(sLayerScaleA(i))
+                            For Each st In StrngSep(sChLineA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
@@ -471,7 +471,7 @@ Public Class Form1
                         ' test runs on the cut text.
                         If Regex.IsMatch(Line, "A3") = True Or Regex.IsMatch(Line, "Ａ３") = True Or Regex.IsMatch(Line, "A4") = True Or Regex.IsMatch(Line, "Ａ４") = True Then
                             iKeta = 0
-                            For Each st In StrngSep(sLayerScaleA(i))
+                            For Each st In StrngSep(sChLineA(i))
                                 Scl(iKeta) = st
                                 iKeta = iKeta + 1
                             Next
@@ -496,7 +496,7 @@ Public Class Form1
         End If
 
         ' Shown after the form has been filled, so the user still sees the pre-filled values.
-        If BrockNmeCnt = 1 Then
+        If BlockFlg = 1 Then
             MessageBox.Show("ブロック図形は読み込めません。", "注意", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
     End Sub
@@ -547,7 +547,7 @@ Public Class Form1
         ' and a group scale of 100 the frame is written without asking. With iScale 1, or 0.005,
         ' and a group scale of 100 the user is asked.
         If Math.Abs(iScale - 1 / iSclA(iGrpNmb)) < 0.0001 Then
-            ZmnNmae = ComboBox1.Text
+            ZmnName = ComboBox1.Text
             ' The boxes copied follow the frame type: 0/1 and 6 use TextBox2, 2/3 use TextBox3,
             ' and 4/5 use both.
             If Hairetsu.GetiSclTyp = YOUSHI.A1 Or Hairetsu.GetiSclTyp = YOUSHI.A2 Then
@@ -560,7 +560,7 @@ Public Class Form1
                 A1_2_Scl = TextBox2.Text
                 A3_4_Scl = TextBox3.Text
             End If
-            ' ZumenwakuMain reads ZmnNmae, A1_2_Scl and A3_4_Scl, so they must be set from the
+            ' ZumenwakuMain reads ZmnName, A1_2_Scl and A3_4_Scl, so they must be set from the
             ' form before this call.
             ZumenwakuMain()
             Me.Close()
@@ -568,7 +568,7 @@ Public Class Form1
             ' Yes takes the same path as a matching scale. No returns and leaves the form open for
             ' changes.
             If MessageBox.Show("登録図枠と現グループレイヤの縮尺が異なります。" & vbCrLf & "作業を続けますか？", "注意", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes Then
-                ZmnNmae = ComboBox1.Text
+                ZmnName = ComboBox1.Text
                 If Hairetsu.GetiSclTyp = YOUSHI.A1 Or Hairetsu.GetiSclTyp = YOUSHI.A2 Then
                     A1_2_Scl = TextBox2.Text
                 ElseIf Hairetsu.GetiSclTyp = YOUSHI.A3 Or Hairetsu.GetiSclTyp = YOUSHI.A4 Then
@@ -690,7 +690,7 @@ Public Class Form1
 
             ' With no registered name in the settings, no text is renamed, and the name warning at
             ' the end always shows.
-            If Left(Line, 2) = "ch" AndAlso GetZmnNmae <> "" Then
+            If Left(Line, 2) = "ch" AndAlso GetZmnName <> "" Then
                 iKeta = 0
                 For Each st In StrngSep(Line)
                     Scl(iKeta) = st
@@ -699,12 +699,12 @@ Public Class Form1
 
                 ' Quotes are stripped and both sides trimmed. The leading space that StrngSep
                 ' leaves on the text therefore does not block an exact match.
-                If Scl(4).Replace("""", "").Trim = GetZmnNmae.Trim Then
+                If Scl(4).Replace("""", "").Trim = GetZmnName.Trim Then
                     FielNmae = """"
                     ' Keeps the line through its first double quote and replaces the whole text
                     ' with the chosen name. For example, `ch 10 5 2 0 "平面図` becomes `ch 10 5 2 0
-                    ' "` followed by ZmnNmae.
-                    Line = Left(Line, Line.IndexOf(FielNmae) + 1) & ZmnNmae
+                    ' "` followed by ZmnName.
+                    Line = Left(Line, Line.IndexOf(FielNmae) + 1) & ZmnName
 
                     iKeta = 0
                     For Each st In StrngSep(Line)
@@ -716,9 +716,9 @@ Public Class Form1
                     If (Scl(1)) < (ZmnSize / iScale / 6) Then
                         iTxtcng = 1
                     End If
-                ElseIf Regex.IsMatch(Line, Regex.Escape(GetZmnNmae)) Then
+                ElseIf Regex.IsMatch(Line, Regex.Escape(GetZmnName)) Then
                     FielNmae = """"
-                    Line = Left(Line, Line.IndexOf(FielNmae) + 1) & ZmnNmae
+                    Line = Left(Line, Line.IndexOf(FielNmae) + 1) & ZmnName
 
                     iKeta = 0
                     For Each st In StrngSep(Line)
@@ -2001,7 +2001,7 @@ Public Class Form1
     ''' Leaves each shared array with one empty element. UBound then gives 0, so the "fewer than two
     ''' lines" checks treat the frame as not registered.
     ''' </summary>
-    Public Sub purge()
+    Public Sub Purge()
         ReDim Hairetsu.sArrayD(0)
         ReDim Hairetsu.sArrayD2(0)
     End Sub

@@ -12,7 +12,7 @@ Module Hairetsu
     ''' <summary>
     ''' 1 when the frame goes on the registered group and layer, 0 when on the chosen ones.
     ''' </summary>
-    Public DefoltGY As Integer
+    Public DefaultGY As Integer
     ''' <summary>
     ''' Built from the working directory when the module is first used, so later changes to that
     ''' directory do not move these files.

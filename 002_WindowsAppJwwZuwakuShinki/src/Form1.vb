@@ -16,8 +16,8 @@ Public Class Form1
     Private GetiKetaNum As Integer
     Private iScale As Double
 
-    Private ZmnNmae As String
-    Private GetZmnNmae As String
+    Private ZmnName As String
+    Private GetZmnName As String
 
     Private sCngLayerG As String
     Private sCngLayerY As String
@@ -68,24 +68,24 @@ Public Class Form1
     ''' may itself contain spaces. Example: "ch 10 20 3 0 "A1 1/50" gives "10", "20", "3", "0" and "
     ''' "A1 1/50".
     ''' </summary>
-    Public Function StrngSep(sLayerScale As String) As String()
+    Public Function StrngSep(sChLine As String) As String()
         Dim spcArray(4) As Integer
         Dim strArray(4) As String
         Dim i As Integer = 0
-        spcArray(0) = sLayerScale.IndexOf(" ", 2)
+        spcArray(0) = sChLine.IndexOf(" ", 2)
         For i = 1 To 4
-            spcArray(i) = sLayerScale.IndexOf(" ", spcArray(i - 1) + 1)
+            spcArray(i) = sChLine.IndexOf(" ", spcArray(i - 1) + 1)
         Next i
 
         For i = 0 To 3
 
-            strArray(i) = sLayerScale.Substring((spcArray(i)) + 1, spcArray(i + 1) - spcArray(i) - 1)
+            strArray(i) = sChLine.Substring((spcArray(i)) + 1, spcArray(i + 1) - spcArray(i) - 1)
 
         Next i
         i = 4
         ' The text field keeps its leading space and opening quote. Callers remove the quotes and
         ' trim before comparing it.
-        strArray(i) = sLayerScale.Substring((spcArray(i)))
+        strArray(i) = sChLine.Substring((spcArray(i)))
 
         Return strArray
 
@@ -123,7 +123,7 @@ Public Class Form1
         ReDim Preserve sArrayD2(8)
         GetiSclTyp = sArrayD2(0)
         GetiKetaNum = sArrayD2(1)
-        GetZmnNmae = sArrayD2(2)
+        GetZmnName = sArrayD2(2)
         ' A blank scale defaults to 1. A non-numeric value throws on conversion to Double.
         If sArrayD2(3) = "" Then
             iScale = 1
@@ -256,18 +256,18 @@ Public Class Form1
         Dim sArrayG_Scl(15) As Double
 
         If CheckBox1.Checked Then
-            DefoltGY = 1
+            DefaultGY = 1
         Else
-            DefoltGY = 0
+            DefaultGY = 0
         End If
         ' The checkbox state is saved before any validation. The choice persists even if the user
         ' later answers No or cancels Form2.
         ReDim sArrayD4(0)
-        sArrayD4(0) = DefoltGY.ToString
+        sArrayD4(0) = DefaultGY.ToString
         System.IO.File.WriteAllLines(sFilePathD4, sArrayD4, System.Text.Encoding.Default)
         ' With the registered setting, sCngLayerG and sCngLayerY are left as they were, and
         ' ZumenwakuMain writes sTrkG and sTrkY instead.
-        If DefoltGY = 0 Then
+        If DefaultGY = 0 Then
             If TextBox1.Text = "" Then
                 MessageBox.Show("描画グループは現グループとします。", "注意")
                 sCngLayerG = sLayerG
@@ -315,7 +315,7 @@ Public Class Form1
             iCount = iCount + 1
         Next
 
-        If DefoltGY = 1 Then
+        If DefaultGY = 1 Then
 
             ' Same letter-to-index mapping as above, applied to the registered group from the
             ' settings file.
@@ -380,7 +380,7 @@ Public Class Form1
                 ' closes the form without writing.
                 If NewForm2.flg = 1 Then
 
-                    ZmnNmae = NewForm2.TextBox1.Text
+                    ZmnName = NewForm2.TextBox1.Text
 
                     ' Each scale type reads only the text boxes it filled. The other scale string
                     ' keeps whatever value it had before.
@@ -442,7 +442,7 @@ Public Class Form1
 
                     If NewForm2.flg = 1 Then
 
-                        ZmnNmae = NewForm2.TextBox1.Text
+                        ZmnName = NewForm2.TextBox1.Text
 
                         If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
                             A1_2_Scl = NewForm2.TextBox2.Text
@@ -509,7 +509,7 @@ Public Class Form1
 
             If NewForm2.flg = 1 Then
 
-                ZmnNmae = NewForm2.TextBox1.Text
+                ZmnName = NewForm2.TextBox1.Text
 
                 If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
                     A1_2_Scl = NewForm2.TextBox2.Text
@@ -567,7 +567,7 @@ Public Class Form1
 
                 If NewForm2.flg = 1 Then
 
-                    ZmnNmae = NewForm2.TextBox1.Text
+                    ZmnName = NewForm2.TextBox1.Text
 
                     If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
                         A1_2_Scl = NewForm2.TextBox2.Text
@@ -614,7 +614,7 @@ Public Class Form1
         Dim CndName As String
         Dim A1_4_SclFlg As Integer
         Dim sString(4) As String
-        Dim ZmnNmaeDfind As Integer
+        Dim iUmekomi As Integer
         Dim sArrayJ() As String
         sArrayJ = File.ReadAllLines(sFilePathJ, System.Text.Encoding.Default)
         LastNum = UBound(sArrayJ)
@@ -628,13 +628,13 @@ Public Class Form1
         Next
         ReDim Preserve sArrayJ(LastNum - 1)
 
-        ZmnNmaeDfind = 0
+        iUmekomi = 0
         LastNum = UBound(sArrayJ)
         For i = 0 To LastNum
 
             Separator = sArrayJ(i)
             If Strings.Left(Separator, 1) = "#" Then
-                ZmnNmaeDfind = i
+                iUmekomi = i
                 Exit For
             End If
         Next
@@ -644,8 +644,8 @@ Public Class Form1
         ' slot and is overwritten by the lg line below, and the closing "#" is written again at
         ' the end. With no "#" line the index stays 0, so only the first remaining line survives,
         ' and the lg line overwrites it.
-        ReDim Preserve sArrayJ(ZmnNmaeDfind)
-        If DefoltGY = 0 Then
+        ReDim Preserve sArrayJ(iUmekomi)
+        If DefaultGY = 0 Then
             LastNum = UBound(sArrayJ)
             ' Each append writes into the last slot and then grows the array by one. The last slot
             ' is therefore always an empty spare, which the next write fills and which the final
@@ -689,8 +689,8 @@ Public Class Form1
             Exit Sub
         End If
 
-        Dim A1_4_ZmnNmae As Integer
-        A1_4_ZmnNmae = 0
+        Dim A1_4_ZmnNameFlg As Integer
+        A1_4_ZmnNameFlg = 0
         A1_4_SclFlg = 0
         For i = 0 To MLastNum
 
@@ -699,7 +699,7 @@ Public Class Form1
             ' With group and layer chosen by hand, every lg and ly line inside the registered
             ' block is rewritten too, so the whole block draws on the chosen group and layer. With
             ' the registered setting, the block's own lg and ly lines are kept.
-            If DefoltGY = 0 Then
+            If DefaultGY = 0 Then
 
                 If Strings.Left(Separator, 2) = "lg" Then
                     Separator = "lg" & sCngLayerG
@@ -711,9 +711,9 @@ Public Class Form1
 
             End If
 
-            ' Name replacement runs only when a registered name exists. When GetZmnNmae is empty,
-            ' A1_4_ZmnNmae stays 0 and the name warning at the end always appears.
-            If GetZmnNmae <> "" AndAlso Strings.Left(Separator, 2) = "ch" Then
+            ' Name replacement runs only when a registered name exists. When GetZmnName is empty,
+            ' A1_4_ZmnNameFlg stays 0 and the name warning at the end always appears.
+            If GetZmnName <> "" AndAlso Strings.Left(Separator, 2) = "ch" Then
 
                 j = 0
 
@@ -724,25 +724,25 @@ Public Class Form1
 
                 ' An exact match on the quoted text, after removing quotes and surrounding blanks.
                 ' In this branch the flag is set only if the line also passes the position test.
-                If sString(4).Replace("""", "").Trim = GetZmnNmae.Trim Then
+                If sString(4).Replace("""", "").Trim = GetZmnName.Trim Then
                     CndName = """"
 
                     ' Keeps everything up to and including the first quote, then appends the new
                     ' name. Example: "ch 10 20 3 0 "OLD" becomes "ch 10 20 3 0 "NewName". A line
                     ' with no quote gives Left(s, 0), so the line becomes the bare name.
-                    Separator = Strings.Left(Separator, Separator.IndexOf(CndName) + 1) & ZmnNmae
+                    Separator = Strings.Left(Separator, Separator.IndexOf(CndName) + 1) & ZmnName
 
-                    If sString(1) < ZmnSize / iScale / 6 Then A1_4_ZmnNmae = 1
+                    If sString(1) < ZmnSize / iScale / 6 Then A1_4_ZmnNameFlg = 1
 
-                ElseIf Regex.IsMatch(Separator, Regex.Escape(GetZmnNmae)) Then
+                ElseIf Regex.IsMatch(Separator, Regex.Escape(GetZmnName)) Then
 
                     ' The registered name is found anywhere in the line, as plain text. In this
                     ' branch the flag ends up 1 regardless of the position test.
                     CndName = """"
-                    Separator = Strings.Left(Separator, Separator.IndexOf(CndName) + 1) & ZmnNmae
-                    If sString(1) < ZmnSize / iScale / 6 Then A1_4_ZmnNmae = 1
+                    Separator = Strings.Left(Separator, Separator.IndexOf(CndName) + 1) & ZmnName
+                    If sString(1) < ZmnSize / iScale / 6 Then A1_4_ZmnNameFlg = 1
 
-                    A1_4_ZmnNmae = 1
+                    A1_4_ZmnNameFlg = 1
 
                 End If
             End If
@@ -2088,7 +2088,7 @@ Public Class Form1
         Next
         ' Each warning appears when no line set its flag during the loop. The file is still
         ' written either way.
-        If A1_4_ZmnNmae = 0 Then
+        If A1_4_ZmnNameFlg = 0 Then
             MessageBox.Show("図面名称の記載について確認が必要です。", "注意", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
         If A1_4_SclFlg = 0 Then
