@@ -613,7 +613,7 @@ Public Class Form1
         ' field.
         Dim CndName As String
         Dim A1_4_SclFlg As Integer
-        Dim sString(4) As String
+        Dim Fields(4) As String
         Dim iUmekomi As Integer
         Dim sArrayJ() As String
         sArrayJ = File.ReadAllLines(sFilePathJ, System.Text.Encoding.Default)
@@ -718,13 +718,13 @@ Public Class Form1
                 j = 0
 
                 For Each sidx As String In StrngSep(Separator)
-                    sString(j) = sidx
+                    Fields(j) = sidx
                     j = j + 1
                 Next
 
                 ' An exact match on the quoted text, after removing quotes and surrounding blanks.
                 ' In this branch the flag is set only if the line also passes the position test.
-                If sString(4).Replace("""", "").Trim = GetZmnName.Trim Then
+                If Fields(4).Replace("""", "").Trim = GetZmnName.Trim Then
                     CndName = """"
 
                     ' Keeps everything up to and including the first quote, then appends the new
@@ -732,7 +732,7 @@ Public Class Form1
                     ' with no quote gives Left(s, 0), so the line becomes the bare name.
                     Separator = Strings.Left(Separator, Separator.IndexOf(CndName) + 1) & ZmnName
 
-                    If sString(1) < ZmnSize / iScale / 6 Then A1_4_ZmnNameFlg = 1
+                    If Fields(1) < ZmnSize / iScale / 6 Then A1_4_ZmnNameFlg = 1
 
                 ElseIf Regex.IsMatch(Separator, Regex.Escape(GetZmnName)) Then
 
@@ -740,16 +740,16 @@ Public Class Form1
                     ' branch the flag ends up 1 regardless of the position test.
                     CndName = """"
                     Separator = Strings.Left(Separator, Separator.IndexOf(CndName) + 1) & ZmnName
-                    If sString(1) < ZmnSize / iScale / 6 Then A1_4_ZmnNameFlg = 1
+                    If Fields(1) < ZmnSize / iScale / 6 Then A1_4_ZmnNameFlg = 1
 
                     A1_4_ZmnNameFlg = 1
 
                 End If
             End If
 
-            ' Gives sString five fresh slots on every line, ready for the StrngSep results of the
+            ' Gives Fields five fresh slots on every line, ready for the StrngSep results of the
             ' scale branches below.
-            ReDim sString(4)
+            ReDim Fields(4)
 
             If GetiSclTyp = YOUSHI.A1 Or GetiSclTyp = YOUSHI.A2 Then
 
@@ -785,14 +785,14 @@ Public Class Form1
                             ' keeps its old value.
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
                             ' Sets the flag when the line's second field is below ZmnSize / iScale
                             ' / 6. Example: ZmnSize "594" and iScale 0.01 give 594 / 0.01 / 6 =
                             ' 9900, so a line at 5000 counts and one at 12000 does not. One
                             ' qualifying line is enough.
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１／") > -1 And Separator.IndexOf("１／") = Separator.LastIndexOf("１／") Then
 
@@ -807,10 +807,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("A1:") > -1 And Separator.IndexOf("1:") = Separator.LastIndexOf("1:") Then
 
@@ -827,10 +827,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("A1：") > -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
 
@@ -845,10 +845,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("Ａ１:") > -1 And Separator.IndexOf("1:") = Separator.LastIndexOf("1:") Then
 
@@ -863,10 +863,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("Ａ１：") > -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
 
@@ -881,10 +881,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("1:") > -1 And Separator.IndexOf("1:") = Separator.LastIndexOf("1:") Then
 
@@ -899,10 +899,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１:") > -1 And Separator.IndexOf("１:") = Separator.LastIndexOf("１:") Then
 
@@ -917,10 +917,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("1：") > -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
 
@@ -935,10 +935,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１：") > -1 And Separator.IndexOf("１：") = Separator.LastIndexOf("１：") Then
 
@@ -953,10 +953,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         End If
 
@@ -973,10 +973,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("１／") > -1 And Separator.IndexOf("１／") = Separator.LastIndexOf("１／") Then
 
@@ -991,10 +991,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("1:") > -1 And Separator.IndexOf("1:") = Separator.LastIndexOf("1:") Then
 
@@ -1009,10 +1009,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("１:") > -1 And Separator.IndexOf("１:") = Separator.LastIndexOf("１:") Then
 
@@ -1027,10 +1027,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("1：") > -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
 
@@ -1045,10 +1045,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("１：") > -1 And Separator.IndexOf("１：") = Separator.LastIndexOf("１：") Then
 
@@ -1063,10 +1063,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("図示") > -1 Then
 
@@ -1075,10 +1075,10 @@ Public Class Form1
 
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     End If
 
@@ -1103,10 +1103,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１／") > -1 And Separator.IndexOf("１／") = Separator.LastIndexOf("１／") Then
 
@@ -1121,10 +1121,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("A3:") > -1 And Separator.IndexOf("3:") = Separator.LastIndexOf("3:") Then
 
@@ -1139,10 +1139,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("A3：") > -1 And Separator.IndexOf("3：") = Separator.LastIndexOf("3：") Then
 
@@ -1157,10 +1157,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("Ａ３:") > -1 And Separator.IndexOf("Ａ３:") = Separator.LastIndexOf("Ａ３:") Then
 
@@ -1175,10 +1175,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("Ａ３：") > -1 And Separator.IndexOf("Ａ３：") = Separator.LastIndexOf("Ａ３：") Then
 
@@ -1193,10 +1193,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("1:") > -1 And Separator.IndexOf("1:") = Separator.LastIndexOf("1:") Then
 
@@ -1211,10 +1211,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１:") > -1 And Separator.IndexOf("１:") = Separator.LastIndexOf("１:") Then
 
@@ -1229,10 +1229,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("1：") > -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
 
@@ -1247,10 +1247,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１：") > -1 And Separator.IndexOf("１：") = Separator.LastIndexOf("１：") Then
 
@@ -1265,10 +1265,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         End If
 
@@ -1285,10 +1285,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("１／") > -1 And Separator.IndexOf("１／") = Separator.LastIndexOf("１／") Then
 
@@ -1303,10 +1303,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("1:") > -1 And Separator.IndexOf("1:") = Separator.LastIndexOf("1:") Then
 
@@ -1321,10 +1321,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("１:") > -1 And Separator.IndexOf("１:") = Separator.LastIndexOf("１:") Then
 
@@ -1339,10 +1339,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("1：") > -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
 
@@ -1357,10 +1357,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("１：") > -1 And Separator.IndexOf("１：") = Separator.LastIndexOf("１：") Then
 
@@ -1375,10 +1375,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("図示") > -1 Then
 
@@ -1386,10 +1386,10 @@ Public Class Form1
                         Separator = Strings.Left(Separator, Separator.IndexOf(CndName) - 1) & A3_4_Scl
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     End If
 
@@ -1413,10 +1413,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("１／") > -1 And Separator.IndexOf("１／") = Separator.LastIndexOf("１／") Then
 
@@ -1431,10 +1431,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("1:") > -1 And Separator.IndexOf("A1:") = -1 And Separator.IndexOf("1:") = Separator.LastIndexOf("1:") Then
 
@@ -1449,10 +1449,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("１:") > -1 And Separator.IndexOf("Ａ１:") = -1 And Separator.IndexOf("１:") = Separator.LastIndexOf("１:") Then
 
@@ -1467,10 +1467,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("1：") > -1 And Separator.IndexOf("A1：") = -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
 
@@ -1485,10 +1485,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("１：") > -1 And Separator.IndexOf("Ａ１：") = -1 And Separator.IndexOf("１：") = Separator.LastIndexOf("１：") Then
 
@@ -1503,10 +1503,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("図示") > -1 Then
 
@@ -1514,10 +1514,10 @@ Public Class Form1
                         Separator = Strings.Left(Separator, Separator.IndexOf(CndName) - 1) & A1_2_Scl
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     End If
 
@@ -1544,10 +1544,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１／") > -1 And Separator.IndexOf("１／") = Separator.LastIndexOf("１／") Then
 
@@ -1562,10 +1562,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("A1:") > -1 And Separator.IndexOf("1:") = Separator.LastIndexOf("1:") Then
 
@@ -1580,10 +1580,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("A1：") > -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
 
@@ -1598,10 +1598,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("Ａ１:") > -1 And Separator.IndexOf("１:") = Separator.LastIndexOf("１:") Then
 
@@ -1616,10 +1616,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("Ａ１：") > -1 And Separator.IndexOf("１：") = Separator.LastIndexOf("１：") Then
 
@@ -1634,10 +1634,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("1:") > -1 And Separator.IndexOf("1:") = Separator.LastIndexOf("1:") Then
 
@@ -1652,10 +1652,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１:") > -1 And Separator.IndexOf("１:") = Separator.LastIndexOf("１:") Then
 
@@ -1670,10 +1670,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１：") > -1 And Separator.IndexOf("１：") = Separator.LastIndexOf("１：") Then
 
@@ -1688,10 +1688,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("1：") > -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
 
@@ -1706,10 +1706,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("図示") > -1 Then
 
@@ -1717,10 +1717,10 @@ Public Class Form1
                             Separator = Strings.Left(Separator, Separator.IndexOf(CndName) - 1) & A1_2_Scl
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         End If
 
@@ -1737,10 +1737,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("1/") > -1 And Separator.IndexOf("1/") = Separator.LastIndexOf("1/") And Separator.IndexOf("（") > -1 Then
 
@@ -1755,10 +1755,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf(":") > -1 And Separator.IndexOf("A1:") = -1 And Separator.IndexOf("Ａ１:") = -1 And Separator.IndexOf(":") = Separator.LastIndexOf(":") And Separator.IndexOf("(") > -1 Then
 
@@ -1773,10 +1773,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf(":") > -1 And Separator.IndexOf("A1:") = -1 And Separator.IndexOf("Ａ１:") = -1 And Separator.IndexOf(":") = Separator.LastIndexOf(":") And Separator.IndexOf("（") > -1 Then
 
@@ -1791,10 +1791,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("：") > -1 And Separator.IndexOf("A1：") = -1 And Separator.IndexOf("Ａ１：") = -1 And Separator.IndexOf("：") = Separator.LastIndexOf("：") And Separator.IndexOf("(") > -1 Then
 
@@ -1809,10 +1809,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("：") > -1 And Separator.IndexOf("A1：") = -1 And Separator.IndexOf("Ａ１：") = -1 And Separator.IndexOf("：") = Separator.LastIndexOf("：") And Separator.IndexOf("（") > -1 Then
 
@@ -1827,10 +1827,10 @@ Public Class Form1
                         End If
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("1/") > -1 And Separator.IndexOf("1/") = Separator.LastIndexOf("1/") And Strings.Left(Separator.Remove(0, Separator.IndexOf("""") + 1), 1) = "1" Then
 
@@ -1845,10 +1845,10 @@ Public Class Form1
 
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("1:") > -1 And Separator.IndexOf("1:") = Separator.LastIndexOf("1:") And Strings.Left(Separator.Remove(0, Separator.IndexOf("""") + 1), 1) = "1" Then
 
@@ -1858,10 +1858,10 @@ Public Class Form1
 
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     ElseIf Separator.IndexOf("1：") > -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") And Strings.Left(Separator.Remove(0, Separator.IndexOf("""") + 1), 1) = "1" Then
 
@@ -1871,10 +1871,10 @@ Public Class Form1
 
                         Dim i3 As Integer = 0
                         For Each sidx As String In StrngSep(Separator)
-                            sString(i3) = sidx
+                            Fields(i3) = sidx
                             i3 = i3 + 1
                         Next
-                        If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                        If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                     End If
 
@@ -1896,10 +1896,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１／") > -1 And Separator.IndexOf("１／") = Separator.LastIndexOf("１／") Then
 
@@ -1914,10 +1914,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("A3:") > -1 And Separator.IndexOf("3:") = Separator.LastIndexOf("3:") Then
 
@@ -1932,10 +1932,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("A3：") > -1 And Separator.IndexOf("3：") = Separator.LastIndexOf("3：") Then
 
@@ -1950,10 +1950,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("Ａ３:") > -1 And Separator.IndexOf("３:") = Separator.LastIndexOf("３:") Then
 
@@ -1968,10 +1968,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("Ａ３：") > -1 And Separator.IndexOf("３：") = Separator.LastIndexOf("３：") Then
 
@@ -1986,10 +1986,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("1:") > -1 And Separator.IndexOf("1:") = Separator.LastIndexOf("1:") Then
 
@@ -2004,10 +2004,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１:") > -1 And Separator.IndexOf("１:") = Separator.LastIndexOf("１:") Then
 
@@ -2022,10 +2022,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("1：") > -1 And Separator.IndexOf("1：") = Separator.LastIndexOf("1：") Then
 
@@ -2040,10 +2040,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("１：") > -1 And Separator.IndexOf("１：") = Separator.LastIndexOf("１：") Then
 
@@ -2058,10 +2058,10 @@ Public Class Form1
                             End If
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         ElseIf Separator.IndexOf("図示") > -1 Then
 
@@ -2069,10 +2069,10 @@ Public Class Form1
                             Separator = Strings.Left(Separator, Separator.IndexOf(CndName) - 1) & A3_4_Scl
                             Dim i3 As Integer = 0
                             For Each sidx As String In StrngSep(Separator)
-                                sString(i3) = sidx
+                                Fields(i3) = sidx
                                 i3 = i3 + 1
                             Next
-                            If sString(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
+                            If Fields(1) < ZmnSize / iScale / 6 Then A1_4_SclFlg = 1
 
                         End If
 
